@@ -1,0 +1,49 @@
+Partial Class FPEditor
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnuFile_Traffic_Restore As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator22 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFile_Traffic_IsACUsed As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFile_Traffic_WhereACUsed As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator14 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFile_Exit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_New As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_Clear As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFP_Subset As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_Validate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_Convert As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFP_TimeTable As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_FindReplace As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_DeleteSelected As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_TextEditor As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator17 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFP_AdjustETA As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_AdjustETD As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_Advance As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_Retard As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_AdjustDays As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_Normalize As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator21 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFP_Sit_Minimum As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tbSit_Minimum As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents mnuFP_ETDPreset As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tbETDPreset As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents mnuAircraft As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_Load As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_Merge As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuAC_BulkAdd As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_Modify As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_AddSingle As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_CheckMissing As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_RestoreCruise As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_TextEditor As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuAC_Delete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_DeleteSelected As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_DeleteUnused As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_Clear As System.Windows.Forms.ToolStripMenuItem
+End Class

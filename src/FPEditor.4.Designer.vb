@@ -1,0 +1,49 @@
+Partial Class FPEditor
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuAC_Save As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_SaveAs As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator18 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuAC_FindACInTraffic As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_Renumber As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAirports As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAP_Find As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuAP_LocalTime As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAP_Edit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAP_ConfirmTemp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAP_BulkUpdate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuAP_GetAirports As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_Reload As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_Backup As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_SuppressWarnings As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_IDNonStockAPs As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_AllDrives As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_Updates As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelp_Manual As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelp_About As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmnuAC As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmnuAC_Modify As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmnuAC_AircraftEditor As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cmnuAC_Delete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmnuAC_DeleteSelected As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmnuAC_DeleteUnused As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator16 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cmnuAC_TextEditor As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmnuAP As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmnuAP_AirportEditor As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmnuAP_TimeOffset As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmnuAP_AirportTree As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmnuFP As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmnuFP_TextEditor As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmnuFP_Delete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_OpenMainPanel As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator24 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator25 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuOptions_CompileRaw As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,50 @@
+Partial Class Main_Panel
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents tbPath_Source As System.Windows.Forms.TextBox
+    Friend WithEvents btnSelect_Path_Source As System.Windows.Forms.Button
+    Friend WithEvents btnSelect_Path_Save As System.Windows.Forms.Button
+    Friend WithEvents tbPath_Save As System.Windows.Forms.TextBox
+    Friend WithEvents chkMakeSLEntry As System.Windows.Forms.CheckBox
+    Friend WithEvents tbName_SLEntry As System.Windows.Forms.TextBox
+    Friend WithEvents lblName_SLEntry As System.Windows.Forms.Label
+    Friend WithEvents btnSave As System.Windows.Forms.Button
+    Friend WithEvents lblInstallFor As System.Windows.Forms.Label
+    Friend WithEvents MainMenuBar As MenuStrip
+    Friend WithEvents mnuFile As ToolStripMenuItem
+    Friend WithEvents mnuFile_Merge As ToolStripMenuItem
+    Friend WithEvents mnuFile_Reload As ToolStripMenuItem
+    Friend WithEvents mnuFile_SaveAs As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFile_Traffic_Validate As ToolStripMenuItem
+    Friend WithEvents mnuFile_Traffic_Convert As ToolStripMenuItem
+    Friend WithEvents mnuFile_Traffic_FindFS9 As ToolStripMenuItem
+    Friend WithEvents mnuFile_Traffic_Restore As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator22 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFile_Exit As ToolStripMenuItem
+    Friend WithEvents mnuFP As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFP_Subset As ToolStripMenuItem
+    Friend WithEvents mnuFP_Validate As ToolStripMenuItem
+    Friend WithEvents mnuFP_Convert As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFP_ArrDep As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator17 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFP_AdjustETA As ToolStripMenuItem
+    Friend WithEvents mnuFP_Advance As ToolStripMenuItem
+    Friend WithEvents mnuFP_Retard As ToolStripMenuItem
+    Friend WithEvents mnuFP_AdjustDays As ToolStripMenuItem
+    Friend WithEvents mnuFP_Normalize As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator21 As ToolStripSeparator
+    Friend WithEvents mnuFP_Sit_Minimum As ToolStripMenuItem
+    Friend WithEvents tbSit_Minimum As ToolStripTextBox
+    Friend WithEvents mnuFP_ETDPreset As ToolStripMenuItem
+    Friend WithEvents tbETDPreset As ToolStripTextBox
+    Friend WithEvents mnuAC As ToolStripMenuItem
+    Friend WithEvents mnuAC_OpenEditor As ToolStripMenuItem
+    Friend WithEvents mnuAC_MissingACs As ToolStripMenuItem
+    Friend WithEvents mnuAC_RestoreCruise As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator9 As ToolStripSeparator
+    Friend WithEvents mnuAC_DeleteUnused As ToolStripMenuItem
+    Friend WithEvents mnuAP As ToolStripMenuItem
+End Class

@@ -1,0 +1,53 @@
+Partial Class Main_Panel
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnuAP_GetInfo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuAP_Editor As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuAP_GetAirports As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_Reload As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_Backup As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_SuppressWarnings As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_IDNonStockAPs As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_AllDrives As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_Updates As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelp_UserManual As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelp_About As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAC_EditList As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuOptions_CompileRaw As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFile_Traffic_WhereACUsed As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFile_Traffic_IsACUsed As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuHelp_CheckUpdate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFP_EditList As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFile_Open_Text As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFile_Save As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOptions_OpenFPEditor As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator14 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFP_AdjustETD As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFile_Traffic_MissingACs As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblTrafficFile As System.Windows.Forms.Label
+    Friend WithEvents lblSceneryLibrary As System.Windows.Forms.Label
+    Friend WithEvents mnuAC_MissingTexture As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lblAirline As System.Windows.Forms.Label
+    Friend WithEvents lblCallsign As System.Windows.Forms.Label
+    Friend WithEvents lblSeason As System.Windows.Forms.Label
+    Friend WithEvents pbLogo As System.Windows.Forms.PictureBox
+    Friend WithEvents lblNumLegs As System.Windows.Forms.Label
+    Friend WithEvents lblNumFPs As System.Windows.Forms.Label
+    Friend WithEvents lbAC As System.Windows.Forms.ListBox
+    Friend WithEvents cmnuAC As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmnuAC_Modify As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmnuAC_Delete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmnuAC_Show As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmnuAC_Substitute As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnRepaints As System.Windows.Forms.Button
+End Class
