@@ -8,7 +8,7 @@ Module listAC
         listAC.Clear()
         ' Resetting this makes numbering start again at 1.
         nHighestACRefNo = 0
-        ACListChanged(-2, True, -1)
+        FPEditor.ACListChanged(-2, True, -1)
     End Sub
 
 
@@ -59,7 +59,7 @@ Module listAC
         ' An index out of range is ignored without notice.
         If iIndex >= 0 And iIndex < listAC.Count Then
             listAC.RemoveAt(iIndex)
-            ACListChanged(1, bUpdateList, -1)
+            FPEditor.ACListChanged(1, bUpdateList, -1)
         End If
 
     End Sub
@@ -93,7 +93,7 @@ Module listAC
                 bFound = True
             End If
         Next
-        If bFound Then ACListChanged(1, True, -1)
+        If bFound Then FPEditor.ACListChanged(1, True, -1)
 
     End Sub
 
@@ -110,6 +110,7 @@ Module listAC
                 ListUsedACandAP(FP, listAC_RefNo, Nothing, False)
             Next
             DeleteACListItem_List(listAC, listAC_RefNo, False)
+            bOK = True
         End If
         Return bOK
     End Function
@@ -184,12 +185,12 @@ Module listAC
 
                 If lac_In.RefNo > nHighestACRefNo Then nHighestACRefNo = lac_In.RefNo
 
-                ACListChanged(1, bUpdateList, nIndex)
+                FPEditor.ACListChanged(1, bUpdateList, nIndex)
 
                 ' The current flight plan's leg distances and ETAs depend on this aircraft's
                 ' cruise speed.
                 If bCruiseChanged And Not currentFP Is Nothing Then
-                    If currentFP.ACRefNo = nRefNo Then GetLegDistanceAndETA(True)
+                    If currentFP.ACRefNo = nRefNo Then FPEditor.GetLegDistanceAndETA(True)
                 End If
                 bACListChanged = True
             Else
@@ -280,7 +281,7 @@ Module listAC
         Else
             listAC.Sort(New ACListItem.Compare_Title)
         End If
-        ACListChanged(0, True, -2)
+        FPEditor.ACListChanged(0, True, -2)
 
     End Sub
 
@@ -309,7 +310,7 @@ Module listAC
             End If
             If Not sMsg = "" Then MakeUniqueList_Str(listMsg, sTitle & " - " & sMsg)
         Next
-        ACListChanged(0, True, -2)
+        FPEditor.ACListChanged(0, True, -2)
         If listMsg.Count > 0 Then
             sTitle = "Cruise speed was not restored for the following aircraft: " & UniqueListMsg(listMsg, True)
             OutputMsg(sTitle)
@@ -419,8 +420,8 @@ Module listAC
                         End If
                     End If
                 Next
-                ACListChanged(1, True, -1)
-                FPListChanged(1, True, -2)
+                FPEditor.ACListChanged(1, True, -1)
+                FPEditor.FPListChanged(1, True, -2)
             End If
         End If
 

@@ -397,7 +397,7 @@ Public Class AirportEditor
             End If
 
             ' For an unknown airport, the data comes from the main AP list first. In bulk mode it
-            ' then comes from the bulk file, and otherwise from Airports_Temp.dat.
+            ' then comes from the bulk file, and otherwise from Airport_Temp.dat.
             If m = -1 Then
                 ' This is a new airport...  Probably getting verified from external sources...
                 ' Get the airportitem from AirportList-Main... 
@@ -410,7 +410,7 @@ Public Class AirportEditor
                     afile = listAirport.MakeAirportListItemFromAPFile(tbAPFile.Text, sDes)
                 Else
                     ' Get the AP data directly from Airports_Temp.DAT
-                    sFile = Application.StartupPath & "\Airports_Temp.dat"
+                    sFile = Application.StartupPath & "\Airport_Temp.dat"
                     afile = listAirport.MakeAirportListItemFromAPFile(sFile, sDes)
                 End If
 

@@ -206,6 +206,14 @@ Public Class CollectAircraft
         End If
     End Sub
 
+    Private Sub btnScan_Click(sender As Object, e As EventArgs) Handles btnScan.Click
+
+        ' Scans the folders picked with Select into the aircraft list.
+        MakeAircraftList(listACFolders, Common.fTargetFSVer, listAircraft)
+        ShowACInList()
+        EnableControls()
+    End Sub
+
     Private Sub ShowACInList()
         Dim listDupesTRIM As New List(Of String)
         Dim j As Integer

@@ -373,7 +373,7 @@ Module Common
 
             ' Aircraft paths are looked up again for the new target before the list is
             ' redrawn.
-            listAC.FindPathsToACs(listAC_Main, fTargetFSVer)
+            listAC.FindPathsToACs(listAC_Main, CType(fTargetFSVer, FSVersion))
 
             '--------------------------------------------------------------
             ' Update ACListDpy
@@ -2027,7 +2027,7 @@ Module Common
 
         listAC_Candidates = CollectAircraft.Open("Aircraft to be Checked", False, SelectionMode.MultiExtended, False)
         ' Nothing runs when the user selects no aircraft.
-        If listAC_Candidates.Count > 0 Then TrafficFiles.TrafficFiles(fFunction, listAC_Candidates, Nothing)
+        If listAC_Candidates.Count > 0 Then TrafficFiles.DoTrafficFiles(fFunction, listAC_Candidates, Nothing)
 
     End Sub
 
@@ -2046,7 +2046,7 @@ Module Common
         ' Run the OpenSelectAirport routine if nothing is selected
         If sICAO = "" Then sICAO = listAP.OpenSelectAirport()
 
-        If sICAO <> "" Then TrafficFiles.TrafficFiles(TRAFFIC_CHECKVISIT, Nothing, sICAO)
+        If sICAO <> "" Then TrafficFiles.DoTrafficFiles(TRAFFIC_CHECKVISIT, Nothing, sICAO)
 
     End Sub
 

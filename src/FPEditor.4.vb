@@ -473,19 +473,19 @@ Partial Public Class FPEditor
 #Region "Traffic"
 
     Private Sub mnuFile_Traffic_Convert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        TrafficFiles.ProcessTrafficFiles(1, Nothing, Nothing)
+        TrafficFiles.DoTrafficFiles(1, Nothing, Nothing)
     End Sub 'mnuFile_Traffic_Convert_Click
 
     Private Sub mnuFile_Traffic_Validate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        TrafficFiles.ProcessTrafficFiles(8, Nothing, Nothing)
+        TrafficFiles.DoTrafficFiles(8, Nothing, Nothing)
     End Sub 'mnuFile_Traffic_Validate_Click
 
     Private Sub mnuFile_Traffic_Find_FS9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        TrafficFiles.ProcessTrafficFiles(3, Nothing, Nothing)
+        TrafficFiles.DoTrafficFiles(3, Nothing, Nothing)
     End Sub 'mnuFile_Traffic_Find_FS9_Click
 
     Private Sub mnuFile_Traffic_Restore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Traffic_Restore.Click
-        TrafficFiles.ProcessTrafficFiles(6, Nothing, Nothing)
+        TrafficFiles.DoTrafficFiles(6, Nothing, Nothing)
     End Sub 'mnuFile_Traffic_Restore_Click
 
     Private Sub mnuFile_CheckVisit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_CheckVisit.Click

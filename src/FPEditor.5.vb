@@ -100,7 +100,7 @@ Partial Public Class FPEditor
 
     Private Sub mnuAC_FindAC_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuAC_FindACInTraffic.Click
         If cbAC.SelectedIndex <> -1 Then
-            FindMultiGAFromDirHead(2, Nothing, GetACListItem_Selected.Title)
+            TrafficFiles.DoTrafficFiles(2, Nothing, GetACListItem_Selected.Title)
         Else
             MsgBox("No aircraft selected.")
         End If

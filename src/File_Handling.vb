@@ -279,7 +279,7 @@ Module File_Handling
                         ElseIf sAircraftFile <> ""
                             sAircraftFilePath = sPath_1 & "\Aircraft" & sAircraftFile
                             sAirportFilePath = sPath_1 & "\Airports" & sAircraftFile
-                            sConfigFilePath = sPath_1 & "\AIFPCfg_" & sAircraftFile
+                            sConfigFilePath = sPath_1 & "\AIFPCfg" & sAircraftFile
                         End If
 
                         If Not FileExists(sAircraftFilePath, False) Then
@@ -588,7 +588,7 @@ Module File_Handling
                     For k = 0 To listFP.Count - 1
                         fp = listFP(k)
 
-                        ListFP.AddFPItemToList(fp, listFP, listAC, listAP, k, listUsedACs, listUsedAPs, Nothing, False, k + 1, listReport, False)
+                        AIFP2.ListFP.AddFPItemToList(fp, listFP, listAC, listAP, k, listUsedACs, listUsedAPs, Nothing, False, k + 1, listReport, False)
 
                         'Indicate new progress
                         ProgressBar.IncProgressBar_1(1)
@@ -657,12 +657,12 @@ Module File_Handling
                     ' lines.
                     iLine += 1
                     If FPListItemFromFileLine(sLine, listReport, fp, listAC, listAP)
-                        ListFP.AddFPItemToList(fp, listFP, listAC, listAP, _
+                        AIFP2.ListFP.AddFPItemToList(fp, listFP, listAC, listAP, _
                             -1, listUsedACs, listUsedAPs, Nothing, False, iLine, listReport, False)
                     End If
 
                     If bFSX Then
-                        ListFP.ChangeDayCode(fp, 1)
+                        AIFP2.ListFP.ChangeDayCode(fp, 1)
                     End If
                 End If
                 ' Progress advances by characters, matching the byte-size total set in LoadFile.

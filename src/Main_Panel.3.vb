@@ -170,7 +170,7 @@ Partial Class Main_Panel
                             listACs.Clear()
                             ListACsWithRegNo(sRegNo_SingleLivery(0).Trim, listACs, listAC_Candidates)
                             If listACs.Count >= 1 Then
-                                indices = SelectFromList.Open("Select Base Aircraft for New Livery", listACs, Nothing, "Apply New Livery", "More Options", "")
+                                indices = SelectFromList.Open("Select Base Aircraft for New Livery", listACs, Nothing, "Apply New Livery", "More Options", "", SelectionMode.One, New Point(-1, -1), False)
                                 ' Exactly one pick is applied at once; any other result falls back
                                 ' to the wider selection window.
                                 If indices.Count = 1 Then
@@ -598,8 +598,8 @@ Partial Class Main_Panel
             Dim fok As Boolean
 
             mnuFile_Reload.Enabled = (sLastFileLoaded <> "")
-            mnuFile_Save.Enabled = (fok AndAlso (CheckForChanges("") Or bNewACList) AndAlso sCurrentFPFile <> "" AndAlso sLastFileLoaded.EndsWith(".txt", StringComparison.OrdinalIgnoreCase))
             fok = (listFP_Main.Count > 0)
+            mnuFile_Save.Enabled = (fok AndAlso (CheckForChanges("") Or bNewACList) AndAlso sCurrentFPFile <> "" AndAlso sLastFileLoaded.EndsWith(".txt", StringComparison.OrdinalIgnoreCase))
             mnuFile_Merge.Enabled = fok
             mnuFile_SaveAs.Enabled = fok
             tbCheckVisit.Text = ""
@@ -638,16 +638,16 @@ Partial Class Main_Panel
         End Sub
 
         Private Sub mnuFile_Traffic_Convert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Traffic_Convert.Click
-            TrafficFiles.TrafficFileConversions(1, Nothing, Nothing)
+            TrafficFiles.DoTrafficFiles(1, Nothing, Nothing)
         End Sub
         Private Sub mnuFile_Traffic_Validate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Traffic_Validate.Click
-            TrafficFiles.TrafficFileConversions(8, Nothing, Nothing)
+            TrafficFiles.DoTrafficFiles(8, Nothing, Nothing)
         End Sub
         Private Sub mnuFile_Traffic_Find_FS9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Traffic_FindFS9.Click
-            TrafficFiles.TrafficFileConversions(3, Nothing, Nothing)
+            TrafficFiles.DoTrafficFiles(3, Nothing, Nothing)
         End Sub
         Private Sub mnuFile_Traffic_Restore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Traffic_Restore.Click
-            TrafficFiles.TrafficFileConversions(6, Nothing, Nothing)
+            TrafficFiles.DoTrafficFiles(6, Nothing, Nothing)
         End Sub
         Private Sub mnuFile_CheckVisit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_CheckVisit.Click
             CheckVisit((tbCheckVisit.Text))

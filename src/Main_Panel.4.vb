@@ -20,7 +20,7 @@ Partial Friend Class Main_Panel
         Dim iFP As Integer
 
         Dim oListFP_Dep_APs As New List(Of Integer) From {}
-        Dim oListFP_Arr_APs As New List(Of Integer) From {}
+        Dim oListFP_Arr_APs As New List(Of String) From {}
 
         'Return any missing APs:
         Dim oListFP_APs_Missing As List(Of Integer)
@@ -329,7 +329,7 @@ Partial Friend Class Main_Panel
 
     Private Sub mnuOptions_NoBackup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuOptions_Backup.Click
 
-        bBackupFiles = Not mnuOptions_Backup.Checked
+        bBackupFiles = mnuOptions_Backup.Checked
 
     End Sub
 

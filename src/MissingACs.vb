@@ -326,7 +326,7 @@ Public Class MissingACs
     Private Sub lbMissing_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbMissing.MouseDown
         If e.Button = System.Windows.Forms.MouseButtons.Right Then
             Dim iIndex As Integer = lbMissing.IndexFromPoint(e.X, e.Y)
-            If iIndex <> ListBox.NoIndex Then
+            If iIndex <> ListBox.NoMatches Then
                 lbMissing.SelectedIndex = iIndex
             End If
 

@@ -426,6 +426,14 @@ Public Class Subset
     End Function
 
     '--------------------------------------------------------------
+    Private Sub InitTreeData()
+
+        ' The tree callbacks start from no airport fetched.
+        bSelected = False
+
+    End Sub
+
+    '--------------------------------------------------------------
     Private Sub NodeChecked(ByVal nIndex As Int32)
 
         ' Only ever sets the flag to True; unchecking a node never clears it.
@@ -652,7 +660,7 @@ Public Class Subset
             Next k
 
             ' Marked changed even after an abort, since some plans may already have been removed.
-            FPListChanged(1, True, -1)
+            FPEditor.FPListChanged(1, True, -1)
             sCurrentFPFile = ""
 
             If Not bAbort Then
@@ -679,7 +687,7 @@ Public Class Subset
                         AIFP2.listAP.DeleteAPListItem_Index(listAP_Main, n, False)
                     End If
                 Next n
-                APListChanged(1, True, -1)
+                FPEditor.APListChanged(1, True, -1)
 
             End If
 

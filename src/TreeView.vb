@@ -874,8 +874,8 @@ Public Class TreeView
                                         ' Dimmed folders get the empty image key, which the check,
                                         ' select and collection code all skip.
                                         If nQualify_Dir > 0 Then
-                                            tvnDir.ImageKey = "folder-closed"
-                                            tvnDir.SelectedImageKey = "folder-closed"
+                                            tvnDir.ImageKey = "folder_closed"
+                                            tvnDir.SelectedImageKey = "folder_closed"
                                             tvnDir.Checked = tvnDir.Parent.Checked
                                         Else
                                             tvnDir.ForeColor = Color.Gray                                           'exist but are not otherwise shown
