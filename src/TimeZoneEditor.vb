@@ -279,19 +279,6 @@ Public Class TimezoneEditor
 #End Region
 
 #Region "Display changes"
-    Public Class AsciiCompare
-        Implements IComparer(Of String)
-
-        Public Overloads Function Compare(ByVal x As String, ByVal y As String) As Integer _
-            Implements System.Collections.Generic.IComparer(Of String).Compare
-
-            ' Ordinal ignore-case gives the same order on every culture.
-            Return (String.Compare(x, y, StringComparison.OrdinalIgnoreCase))
-
-        End Function
-
-    End Class
-
     Private Sub tbICAO_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) _
     Handles tbICAO_IATA.LostFocus
 
