@@ -9,7 +9,8 @@
 # MONO_IOMAP=all, Mono turns the "\" the program appends into "/" only for rooted paths.
 set -eu
 
-stubs=$(cd "$(dirname "$0")" && pwd -P)
+# The stand-in folders are those beside this script, or the folder given as the first argument.
+stubs=${1:-$(cd "$(dirname "$0")" && pwd -P)}
 key="${MONO_REGISTRY_PATH:-/etc/mono/registry}/LocalMachine/software/microsoft/microsoft games/flight simulator"
 
 xml() { printf '%s' "$1" | sed -e 's/&/\&amp;/g' -e 's/</\&lt;/g' -e 's/>/\&gt;/g' -e 's/"/\&quot;/g'; }
