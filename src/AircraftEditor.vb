@@ -241,10 +241,10 @@ Public Class AircraftEditor
 						If iSelect < 0 Then tbCruiseSpeed_List.Text = tbCruiseSpeed.Text
 					Else
 						' Outside modify mode, an existing list entry with this title supplies the
-						' reference number and cruise speed. A RefNo of -1 means there is no such
-						' entry.
+						' reference number and cruise speed. A RefNo of 0 (the blank item) means there is
+						' no such entry.
 						iRefNo = listAC.GetACListItem_Title(listAC_Main, sTitle).RefNo
-						If iRefNo <> -1 Then
+						If iRefNo <> 0 Then
 							tbRefNo.Text = iRefNo.ToString
 							tbCruiseSpeed_List.Text = listAC.GetACListItem_RefNo(listAC_Main, iRefNo).Cruise.ToString
 						Else

@@ -436,9 +436,9 @@ Public Class AirportEditor
                     If afile(0) <> "" Then
                         nLat = ValidateDDMMmmPos(afile(4), True)
                         nLon = ValidateDDMMmmPos(afile(5), False)
-                        ' The file elevation is treated as feet and stored in metres, using 3.28
-                        ' feet per metre.
-                        sElevM = (Val(afile(6).Replace(",", ".")) / 3.28).ToString
+                        ' The file's feet are already metres here (APListItemFromFileLine divides
+                        ' by 3.28).
+                        sElevM = Val(afile(6).Replace(",", ".")).ToString
                         DisplayPos()
                     End If
                 Else
@@ -495,6 +495,8 @@ Public Class AirportEditor
             tbCity.Text = aplist(2)
             tbRegion.Text = aplist(1)
             tbCountry.Text = aplist(0)
+            ' "All" saves without Apply, so the fields Apply copies from the boxes are set here too.
+            sNewIATA = aplist(10) : sName = aplist(3) : sCity = aplist(2) : sRegion = aplist(1) : sCountry = aplist(0)
             rbFS9.Checked = aplist(7) <> ""
             ' A single character is the plain FS9 flag "*", not a cross-reference code.
             If aplist(7).Length > 1 Then

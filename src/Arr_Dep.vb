@@ -533,7 +533,10 @@ Public Class Arr_Dep
                             regnum &= "..."
                         Else
                             regnum &= Chr(9)
-                            Do While TextRenderer.MeasureText(regnum, tDisplay, New Size(0, 0), TextFormatFlags.ExpandTabs).Width < w
+                            ' Three tabs always reach the third stop; Mono's TextRenderer does not
+                            ' widen a string for its tabs, so the width alone would never get there.
+                            Do While TextRenderer.MeasureText(regnum, tDisplay, New Size(0, 0), TextFormatFlags.ExpandTabs).Width < w _
+                                    AndAlso Not regnum.EndsWith(vbTab & vbTab & vbTab)
                                 regnum &= Chr(9)
                             Loop
                         End If

@@ -49,6 +49,7 @@ Public Class CheckForUpdate
     Private Sub GetControlFile()
         Try
             bNoConnect = False
+            If sUpdateServer <> "" Then sRemotePath = sUpdateServer
             nReTrys = MAX_RETRYS
             wc = New System.Net.WebClient()
             wc.CachePolicy = New System.Net.Cache.RequestCachePolicy(System.Net.Cache.RequestCacheLevel.NoCacheNoStore)
@@ -142,6 +143,8 @@ Public Class CheckForUpdate
                 Else
                     If bConfirmNoUpdate Then MsgBox("The most recent release of AI Flight Planner is installed")
                 End If
+            ElseIf e.Error IsNot Nothing Then
+                NoConnection(sender, e)
             End If
         Catch ex As System.Net.WebException
             sError = "Unable to access update control file on the AI Flight Planner server." & vbCrLf & vbCrLf & ex.Message

@@ -188,6 +188,7 @@ Public Class CollectAircraft
             'Changing selections - clear any previous work
             lbAC.Items.Clear()
             listACFolders.Clear()
+            listAircraft.Clear()
 
             TreeView.Initialize()
             TreeView.bTree_Path = True
@@ -199,6 +200,9 @@ Public Class CollectAircraft
             TreeView.ShowTree()
 
             listACFolders.AddRange(TreeView.listSelected)
+            ' The picked folders are scanned at once, as All FS9/FSX are; Scan Folders is hidden
+            ' when the form is opened for the traffic-file tools.
+            If listACFolders.Count > 0 Then MakeAircraftList(listACFolders, Common.fTargetFSVer, listAircraft)
 
             ShowACInList()
 

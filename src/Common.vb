@@ -221,6 +221,7 @@ Module Common
     Friend bIDNonStockAPs As Boolean = False
     Friend bAccessAllDrives As Boolean = False
     Friend bNoUpdateOnStartup As Boolean = False
+    Friend sUpdateServer As String = ""     ' Address of the update files; "" keeps CheckForUpdate's own
     Friend bUseIATA As Boolean = False
     Friend bNoFS9cfg As Boolean = False
     Friend bNoFSXcfg As Boolean = False
@@ -372,8 +373,9 @@ Module Common
             End If
 
             ' Aircraft paths are looked up again for the new target before the list is
-            ' redrawn.
+            ' redrawn, and the missing-aircraft list is rebuilt from them, as after a load.
             listAC.FindPathsToACs(listAC_Main, CType(fTargetFSVer, FSVersion))
+            FillMissingACsList()
 
             '--------------------------------------------------------------
             ' Update ACListDpy
@@ -2228,9 +2230,9 @@ Module Common
                         ' If [fltsim.nn] section is found, check to see if it matches a criteria in the kSearch array
                         If listAircraftCFG(i).StartsWith("[fltsim.", StringComparison.OrdinalIgnoreCase) Then
                             For j = 0 To kSearch.Count - 1
-                                If kSearch(0).Field = "*" Then
+                                If kSearch(j).Field = "*" Then
                                     bFound = True
-                                ElseIf kSearch(0).Field <> "" Then
+                                ElseIf kSearch(j).Field <> "" Then
                                     bFound = Match(GetCfgItem(listAircraftCFG, i, kSearch(j).Field), kSearch(j).Match)
                                 Else
                                     For k = i To FindCfgSectionEnd(listAircraftCFG, i)

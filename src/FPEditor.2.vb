@@ -55,9 +55,10 @@ Partial Public Class FPEditor
         ' Stored before the form is created or shown, so it already holds the requested plan when
         ' the window appears.
         iFP_Open = iFP
-        ' Only one editor is ever created; later calls re-show and focus the existing window.
+        ' Only one editor is ever created; later calls re-show and focus the existing window. It is
+        ' the default instance, which callers such as FPEditor.SaveCurrentChanges reach.
         If frmFPEditor Is Nothing Then
-            frmFPEditor = New FPEditor
+            frmFPEditor = My.Forms.FPEditor
             frmFPEditor.Show()
         Else
             ' The window may have been hidden by FPEditorShow_Toggle rather than closed.
@@ -69,7 +70,59 @@ Partial Public Class FPEditor
 
         'set up some items that can be done only after the form object is activated
         frmFPEditor.cbAC.DrawMode = DrawMode.OwnerDrawFixed
+        frmFPEditor.lbFP.DrawMode = DrawMode.OwnerDrawFixed
 
+    End Sub
+
+    Private Sub FPEditor_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim sZone() As String
+
+        'attach the context menus, as the main panel does for its aircraft list
+        lbFP.ContextMenuStrip = cmnuFP
+        cbAC.ContextMenuStrip = cmnuAC
+        lbAP.ContextMenuStrip = cmnuAP
+
+        'time zones read from Timezones.txt at start-up: "offset in hours|description"
+        For Each s As String In listTimeZones
+            sZone = Split(s, "|")
+            cbTimeZone.Items.Add(New Time_and_TimeZones.TimeZone(CInt(Val(sZone(0)) * 60), sZone(1).Trim))
+        Next
+
+        'settings the main panel loaded; summer/standard before local time, which defaults to standard
+        ParrotButtons()
+        chkUseIATA.Checked = bUseIATA
+        rbSumTime.Checked = bUseSummerTime
+        rbStdTime.Checked = Not bUseSummerTime
+        chkLocalTime.Checked = bUseLocalTime
+        cbTimeZone.SelectedIndex = cbTimeZone.FindStringExact(sTimeZone)
+        mnuFP_Sit_Minimum.Checked = nSit_Minimum > 0
+        tbSit_Minimum.Text = Math.Abs(nSit_Minimum).ToString
+        mnuFP_ETDPreset.Checked = nETDPreset > 0
+        tbETDPreset.Text = Math.Abs(nETDPreset).ToString
+
+        'lists already loaded; the leg editor starts empty
+        FPListChanged(0, True, -1)
+        ACListChanged(0, True, -1)
+        APListChanged(0, True, -1)
+        ClearBaseData()
+        EnableTimeZoneSelection()
+
+        'the plan asked for by Open
+        If iFP_Open >= 0 AndAlso iFP_Open < lbFP.Items.Count Then
+            lbFP.SelectedIndex = iFP_Open
+            OpenFPListItem()
+        End If
+    End Sub
+
+    Private Sub FPEditor_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If CheckForChanges("Close") Then
+            'a later Open makes a new editor
+            frmFPEditor = Nothing
+            'with the main panel hidden (editor opened at start-up or "Hide Main Panel"), closing the editor ends the program
+            If Not Main_Panel.Visible Then Main_Panel.Close()
+        Else
+            e.Cancel = True
+        End If
     End Sub
 
     Friend Shared Function FPEditorOpen() As Boolean

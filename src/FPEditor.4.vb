@@ -390,7 +390,7 @@ Partial Public Class FPEditor
 
 #Region "Open/Save"
 #Region "Open"
-    Private Sub mnuFile_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFile.DropDownOpening
         Dim bFPsPresent As Boolean
 
         ' bFPsPresent is narrowed further below for the Compile items.
@@ -399,7 +399,7 @@ Partial Public Class FPEditor
         ' Save is offered only when plans exist, there are changes or a newly loaded Aircraft
         ' List, a current plan file is known, and the last file loaded was a .txt file. Plans
         ' loaded from any other file type have to use Save As.
-        mnuFile_Save.Enabled = bFPsPresent AndAlso (CheckForChanges("") Or bNewACList) AndAlso
+        mnuFile_Save.Enabled = bFPsPresent AndAlso (Not CheckForChanges("") Or bNewACList) AndAlso
          sCurrentFPFile <> "" AndAlso sLastFileLoaded.EndsWith(".txt",
          StringComparison.OrdinalIgnoreCase)
 
@@ -419,7 +419,7 @@ Partial Public Class FPEditor
         If lbAP.SelectedIndices.Count = 1 Then tbCheckVisit.Text = GetAPDes_Index(listAP_Main, lbAP.SelectedIndex)
     End Sub 'mnuFile_Click
 
-    Private Sub mnuFile_Open_Text_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Open_Text_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Open_Text.Click
         If CheckForChanges("Load file") Then
             LoadMainFile(GetFileToOpen(sLastTextFile_Dir, False, "Flightplans", "**", "Select Flight Plan File"))
             ' The directory is recorded after the load so that Merge opens its file dialog there.
@@ -434,17 +434,17 @@ Partial Public Class FPEditor
         End If
     End Sub 'mnuFile_Open_Traffic_Click
 
-    Private Sub mnuFile_Reload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Reload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Reload.Click
         If CheckForChanges("Reload file") Then ReloadLastFile(listFP_Main, listAC_Main, listAP_Main, True)
     End Sub 'mnuFile_Reload_Click
 
-    Private Sub mnuFile_Merge_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Merge_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Merge.Click
         ' No call to CheckForChanges becaue Merge is to be allowed when changes are present
         LoadFile(GetFileToOpen(sLastFileLoaded_Dir, False, "", "**", "Select File to Merge"), _
          listFP_Main, listAC_Main, listAP_Main)
     End Sub 'mnuFile_Merge_Click
 
-    Private Sub mnuFile_Save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Save.Click, mnuFile_SaveAs.Click
 
         If ValidateListsForSave(listFP_Main, listAC_Main, listAP_Main, Nothing, Nothing, -1) Then
             ' This one handler serves both Save and Save As; the flag tells SaveToFile which one
@@ -458,11 +458,11 @@ Partial Public Class FPEditor
 
 #Region "Compile File"
 
-    Private Sub mnuFile_Compile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Compile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Compile.Click
         CompileDialog.Open("", True, True, True, "")
     End Sub 'mnuFile_Compile_Click
 
-    Private Sub mnuFile_CompileAgain_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_CompileAgain_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_CompileAgain.Click
         ' Compile Again reuses the last compile path, while the first compile starts from an empty
         ' path.
         CompileDialog.Open(sLastCompilePath, True, False, False, "")
@@ -472,15 +472,15 @@ Partial Public Class FPEditor
 
 #Region "Traffic"
 
-    Private Sub mnuFile_Traffic_Convert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Traffic_Convert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Traffic_Convert.Click
         TrafficFiles.DoTrafficFiles(1, Nothing, Nothing)
     End Sub 'mnuFile_Traffic_Convert_Click
 
-    Private Sub mnuFile_Traffic_Validate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Traffic_Validate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Traffic_Validate.Click
         TrafficFiles.DoTrafficFiles(8, Nothing, Nothing)
     End Sub 'mnuFile_Traffic_Validate_Click
 
-    Private Sub mnuFile_Traffic_Find_FS9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Traffic_Find_FS9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Traffic_FindFS9.Click
         TrafficFiles.DoTrafficFiles(3, Nothing, Nothing)
     End Sub 'mnuFile_Traffic_Find_FS9_Click
 

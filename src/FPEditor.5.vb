@@ -397,11 +397,11 @@ Partial Public Class FPEditor
         sBase.Focus()
     End Sub
 
-    Private Sub tbTailNumber_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbTailNumber_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles tbTailNumber.TextChanged
         BaseDataChanged()
     End Sub
 
-    Private Sub tbTailNumber_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbTailNumber_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbTailNumber.LostFocus
         Dim s As String
         s = tbTailNumber.Text.Trim
         If s <> "" Then
@@ -417,11 +417,11 @@ Partial Public Class FPEditor
         bUserRegNo = tbTailNumber.Text.Trim <> ""
     End Sub
 
-    Private Sub tbLevel_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbLevel_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles tbLevel.TextChanged
         BaseDataChanged()
     End Sub
 
-    Private Sub tbLevel_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbLevel_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbLevel.LostFocus
         Dim s As String
         s = tbLevel.Text
         If s <> "" Then
@@ -452,7 +452,7 @@ Partial Public Class FPEditor
         End If
     End Sub
 
-    Private Sub chkDOW_TNG_Click(ByVal sender As Object, ByVal e As EventArgs) Handles chkTNG.Click
+    Private Sub chkDOW_TNG_Click(ByVal sender As Object, ByVal e As EventArgs) Handles chkTNG.Click, chkSun.Click, chkMon.Click, chkTue.Click, chkWed.Click, chkThu.Click, chkFri.Click, chkSat.Click
         bLegEdited = True
         EnableLegSaveButtons()
     End Sub
@@ -512,7 +512,7 @@ Partial Public Class FPEditor
         End If
     End Sub
 
-    Private Sub tbLeg_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbLeg_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles tbFN.TextChanged, tbDepTime.TextChanged, tbUserETA.TextChanged, tbAlt.TextChanged
         ' Programmatic filling while a leg is parsed must not mark the leg as edited.
         If Not bParsingLeg Then
             bLegEdited = True
@@ -520,7 +520,7 @@ Partial Public Class FPEditor
         End If
     End Sub
 
-    Private Sub tbDepTime_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbDepTime_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbDepTime.LostFocus
         Dim s As String
         Dim nDep As Integer
         Dim nRepeat As Integer
@@ -551,7 +551,7 @@ Partial Public Class FPEditor
         End If
     End Sub
 
-    Private Sub tbUserETA_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbUserETA_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbUserETA.LostFocus
         Dim s As String
         Dim n, x, y, nUT, nRepeat As Integer
         Dim bError As Boolean
@@ -606,7 +606,7 @@ Partial Public Class FPEditor
         End If
     End Sub
 
-    Private Sub tbAirport_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbAirport_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles tbOrig.TextChanged, tbDest.TextChanged
         Dim s, sDest, sState, sICAO, sLine As String
         Dim lst() As String
         Dim n, x As Integer

@@ -16,7 +16,7 @@ Partial Public Class FPEditor
     Friend WithEvents tbAlt As System.Windows.Forms.TextBox
 
 #Region " Leg Editor Subs & Functions "
-    Private Sub tbAirports_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tbAirports_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbOrig.LostFocus, tbDest.LostFocus
         'Validate orig or dest, depending on which sent this, and use it to make and place new LEG string in Leg Txt Box.
 
         Dim tb As TextBox = CType(sender, TextBox)
@@ -130,7 +130,7 @@ Partial Public Class FPEditor
         bLegEdited = (sAirport <> "")
         EnableLegSaveButtons()
     End Sub
-    Private Sub tbAlt_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tbAlt_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbAlt.LostFocus
         If tbAlt.Text <> "" Then
             ' ValidateAltitude returns "" when the altitude is acceptable. Unlike the flight
             ' number, focus is not returned to the box.
@@ -140,7 +140,7 @@ Partial Public Class FPEditor
             End If
         End If
     End Sub
-    Private Sub tbFN_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tbFN_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbFN.LostFocus
         Dim sFN As String = tbFN.Text
         If sFN <> "" Then
             ' ValidateFN returns error text, or "" when the flight number is valid, so sFN is
@@ -217,7 +217,7 @@ Partial Public Class FPEditor
         Else : Return -1
         End If
     End Function
-    Private Sub lbFP_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub lbFP_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbFP.MouseMove
         Dim Index As Integer = lbFP.IndexFromPoint(e.X, e.Y)
         If Index >= 0 Then
             If Index <> iMouseOverItem_FP Then
@@ -239,7 +239,7 @@ Partial Public Class FPEditor
             iMouseOverItem_FP = -1
         End If
     End Sub
-    Private Sub lbFP_DoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub lbFP_DoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbFP.MouseDoubleClick
         If SelectFPItem() < 0 Then Exit Sub
 
         ' Plans with a positive aircraft ref. no. open in the structured editor, and all others in
@@ -250,7 +250,7 @@ Partial Public Class FPEditor
             OpenFPTextEditor()
         End If
     End Sub
-    Private Sub lbFP_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lbFP_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbFP.SelectedIndexChanged
         FPListChanged(0, False, -1)
     End Sub
     Private Sub DeleteSelectedListItem_FP()
@@ -305,7 +305,7 @@ Partial Public Class FPEditor
         Else : Return ""
         End If
     End Function
-    Private Sub lbFP_DrawItem(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DrawItemEventArgs)
+    Private Sub lbFP_DrawItem(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles lbFP.DrawItem
         If e.Index >= 0 And e.Index < listFP_Main.Count Then
             Dim cbrush As System.Drawing.Brush
             If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
@@ -390,7 +390,7 @@ Partial Public Class FPEditor
         cbAC.ForeColor = Color.Red
         cbAC.Text = sText
     End Sub
-    Private Sub cbAC_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cbAC_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbAC.SelectedIndexChanged
         ' BaseDataChanged is skipped while a leg is being parsed, but distance and ETA are always
         ' recalculated for the new aircraft.
         If Not bParsingLeg Then BaseDataChanged()
@@ -402,7 +402,7 @@ Partial Public Class FPEditor
             tbTailNumber.Text = GetDefaultACRegNo()
         End If
     End Sub
-    Private Sub cbAC_DropDown(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cbAC_DropDown(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbAC.DropDown
         'DropDown is triggered by MouseClick or arrow selection from the tbAC.txt box.
         Dim dWidth As Integer = cbAC.Width          ' set it to the normal width
         Using g As System.Drawing.Graphics = cbAC.CreateGraphics
@@ -447,7 +447,7 @@ Partial Public Class FPEditor
             End If
         End If
     End Sub
-    Private Sub cbAC_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs)
+    Private Sub cbAC_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles cbAC.DrawItem
         Dim aci As listAC.ACListItem
         Dim cbrush As Brush = Brushes.Black
         If e.Index >= 0 And e.Index < listAC_Main.Count Then
@@ -491,7 +491,7 @@ Partial Public Class FPEditor
         End If
         Return lbAP.SelectedIndex
     End Function
-    Private Sub lbAP_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub lbAP_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbAP.MouseMove
         Dim Index As Integer = lbAP.IndexFromPoint(e.X, e.Y)
         If Index >= 0 Then
             If Index <> iMouseOverItem_AP Then
@@ -508,7 +508,7 @@ Partial Public Class FPEditor
         Else : iMouseOverItem_AP = -1
         End If
     End Sub
-    Private Sub lbAP_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub lbAP_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbAP.DoubleClick
         If SelectAPItem() < 0 Then Exit Sub
         Dim APi As listAP.APListItem = listAP.GetAPListItem_Index(listAP_Main, GetAPListIndex_lbIndex(lbAP.SelectedIndex))
         ' APi is Nothing when the displayed text matches no airport list entry.
@@ -594,7 +594,7 @@ Partial Public Class FPEditor
         Else : Return -1
         End If
     End Function
-    Private Sub lbLegs_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub lbLegs_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbLegs.MouseDown
         'Change occurs here, not at SelectedItemChanged if called from within handler because
         ' LostFocus() ValidateTextBoxes is defaulting LEGS control.SelectedIndexChanged to current- 1 w/e
 
@@ -611,7 +611,7 @@ Partial Public Class FPEditor
 
         End If
     End Sub
-    Private Sub lbLegs_DoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub lbLegs_DoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbLegs.MouseDoubleClick
         ' A double-click away from any item leaves no leg in the editor. Parsing needs a non-empty
         ' display list and a single selection.
         If SelectLGItem() < 0 Then
@@ -624,7 +624,7 @@ Partial Public Class FPEditor
         End If
         LGListChanged(0, False, -2)
     End Sub
-    Private Sub lbLegs_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lbLegs_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbLegs.SelectedIndexChanged
         'Need to worry about nlegs becoming zero followiung delete leg, to make sure rbTS is enabled
         'need to worry about clicking on a saved new leg to edit when nleg text is at last nleg - no!
         LGListChanged(0, False, -2)

@@ -6,7 +6,7 @@ Partial Public Class FPEditor
 
     'FOR THE DISPLAY
 
-    Private Sub OnDrawItem_Legs(sender As Object, e As System.Windows.Forms.DrawItemEventArgs)
+    Private Sub OnDrawItem_Legs(sender As Object, e As System.Windows.Forms.DrawItemEventArgs) Handles lbLegs.DrawItem
 
         Dim s As String
         Dim tColor As Brush = Nothing

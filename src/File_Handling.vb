@@ -168,6 +168,11 @@ Module File_Handling
                     listCfg.Clear
                 Else
                     bMergingFPs = True
+                    ' The plans already held keep their airports when the merged file's unused
+                    ' airports are dropped.
+                    For Each fpHeld As AIFP2.ListFP.FPListItem In listFP
+                        ListUsedACandAP(fpHeld, listUsedACs, listUsedAPs, False)
+                    Next
                 End If
             Else
                 listFP = listFP_Rel
@@ -366,6 +371,8 @@ Module File_Handling
                             If Not bAbort Then
                                 sLastTextFile = sTextFilePath
                                 sLastTextFile_Dir = sPath_1
+                                ' Save File Set writes back to the plan file of a fresh load.
+                                If Not (bMergingFPs Or bNew) Then sCurrentFPFile = sTextFilePath
                                 If sConfigFilePath <> "" AndAlso FileExists(sConfigFilePath, False)
                                     ReadTextFile_List(sConfigFilePath, listCfg)
                                 End If
@@ -414,7 +421,7 @@ Module File_Handling
                             ' If no config was kept, the aifp.cfg copied from a package (if any)
                             ' is used.
                             ReadTextFile_List(Application.StartupPath & "\aifp.cfg", listCfg)
-                        Else
+                        ElseIf listWork.Count > 0
                             ' listWork holds the package's aifp.cfg. Airline and callsign are
                             ' compared with the config already held.
                             If GetCfgItem(listWork, 0, "AIRLINE").Equals(GetCfgItem(listCfg, 0, "AIRLINE"), StringComparison.OrdinalIgnoreCase) And _
@@ -641,7 +648,6 @@ Module File_Handling
                     If sLine.StartsWith("//FSXDAYS=", StringComparison.OrdinalIgnoreCase)
                         bFSX = sLine.StartsWith("//FSXDAYS=TRUE", StringComparison.OrdinalIgnoreCase)
                         sLine = ""
-                        bFSX = False
                     ElseIf Not bVersionKnown
                         iResult = MsgBox("Day-encoding scheme of """ & GetLastPathElement(sPath) & """ is not specified. Is day-encoding 0=Sunday, 1=Monday ... 6=Saturday? (i.e., for FS9)", MsgBoxStyle.YesNoCancel)
                         If iResult = MsgBoxResult.Cancel

@@ -358,7 +358,7 @@ Module ListFP
       If fp.ACRefNo > 0 And ((listIndex Is Nothing) OrElse listIndex.BinarySearch(i) >= 0) Then
         bBalked = False
         nCruise = listAC.GetACListItem_RefNo(listAC_Main, CInt(fp.ACRefNo)).Cruise
-        sDes = fp.Legs(fp.Legs.Count - 1).Dest_ICAO
+        sDes = fp.Legs(0).Dest_ICAO
         For j = 1 To fp.Legs.Count - 1
           ' Leg is a class, so editing leg edits the plan held in listFP_Main directly.
           leg = fp.Legs(j)
@@ -384,8 +384,8 @@ Module ListFP
               bBalked = True
             End If
             fp.Legs.Item(j) = leg
-            sDes = leg.Dest_ICAO
           End If
+          sDes = leg.Dest_ICAO
         Next j
         ' The plan counts as done only if the loop ran to the end without balking and the
         ' wrap-around gap from the last arrival to the first departure exceeds nETDPreset. A
@@ -412,11 +412,11 @@ Module ListFP
         leg = fp.Legs.Item(nLegs)
         If leg.Dest_HasUTCOffset Then
           ' When offsets are known, only the sign of nMin_Adjust matters. Example: Std 60, Sum 120
-          ' and a negative nMin_Adjust give +60.
+          ' and a negative nMin_Adjust give -60.
           If nMin_Adjust < 0 Then 'Adjusting STD back to Sum Time (Shorten route times)
-            nAdjust = leg.Dest_UTCOffset_Sum - leg.Dest_UTCOffset_Std
-          Else 'Adjusting Summer/Winter Time forward to STD (Lengthen time during WT)
             nAdjust = leg.Dest_UTCOffset_Std - leg.Dest_UTCOffset_Sum
+          Else 'Adjusting Summer/Winter Time forward to STD (Lengthen time during WT)
+            nAdjust = leg.Dest_UTCOffset_Sum - leg.Dest_UTCOffset_Std
           End If
         Else
           'In SUM period, STD -> Shorten, SUM -> Lower nMin_Adjust (-ve)
@@ -430,9 +430,9 @@ Module ListFP
             ' Each leg's arrival uses its destination's offset. That value carries over to the
             ' next leg's departure from the same airport.
             If nMin_Adjust < 0 Then
-              nAdjust = leg.Dest_UTCOffset_Sum - leg.Dest_UTCOffset_Std
-            Else
               nAdjust = leg.Dest_UTCOffset_Std - leg.Dest_UTCOffset_Sum
+            Else
+              nAdjust = leg.Dest_UTCOffset_Sum - leg.Dest_UTCOffset_Std
             End If
           Else
             nAdjust = nMin_Adjust

@@ -98,7 +98,7 @@ ClearToProceed:
         End If
 
         '   Read auxilliary files
-        If ReadTextFile_List(Application.StartupPath & "\TimeZones.txt", listZones) > 0 Then
+        If ReadTextFile_List(Application.StartupPath & "\Timezones.txt", listZones) > 0 Then
             For Each s In listZones
                 Common.listTimeZones.Add(s)
             Next
@@ -159,6 +159,7 @@ ClearToProceed:
             sLastZipFile_Dir = GetFileFolder(sLastZipFile)
 
             bNoUpdateOnStartup = GetIniVar(INI_NO_AUTOMATIC_UPDATES, listVar).Equals("True", StringComparison.OrdinalIgnoreCase)
+            sUpdateServer = GetIniVar(INI_UPDATE_SERVER, listVar)
             ' Backups are on only when "No Backups" reads "False", so a missing key turns backups
             ' off. SaveIniFile writes the inverse back.
             bBackupFiles = GetIniVar(INI_NO_BACKUPS, listVar).Equals("False", StringComparison.OrdinalIgnoreCase)
@@ -232,7 +233,7 @@ ClearToProceed:
         listUTCOffsets.Sort(New AsciiCompare)
 
         'Find FS9 & FSX folders
-        If sPath_FS9 <> "" Then
+        If sBaseFolder_FS9 <> "" Then
             s = sBaseFolder_FS9 & "\FS9.exe"
             If FileExists(s, False) Then
                 sPath_FS9 = sBaseFolder_FS9
@@ -253,7 +254,7 @@ ClearToProceed:
 
 FSX_Exists:
 
-        If sPath_FSX <> "" Then
+        If sBaseFolder_FSX <> "" Then
             s = sBaseFolder_FSX & "\FSX.exe"
             If FileExists(s, False) Then
                 sPath_FSX = sBaseFolder_FSX
@@ -360,6 +361,7 @@ Installation_Checked:
         listVar.Add("Identify Non-Stock APs=" & bIDNonStockAPs.ToString)
         listVar.Add("Access All Drives=" & bAccessAllDrives.ToString)
         listVar.Add("No Automatic Updates=" & bNoUpdateOnStartup.ToString)
+        listVar.Add("Update Server=" & sUpdateServer)
         listVar.Add("Last_Message_Checked=" & sLastChecked_Message)
         listVar.Add("Last Compile FS Version=" & fLastCompile_FSVer.ToString)
         listVar.Add("Last Compile To Folder_FS9=" & sLastCompile_Dir_FS9)

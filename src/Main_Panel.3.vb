@@ -358,7 +358,7 @@ Partial Class Main_Panel
                             'Add a line break between [fltsim.x] entries
                             If i > 0 Then sFile = vbCrLf Else sFile = ""
                             'Refresh the [fltsim.x] number
-                            listSource(i) = sFile & "[fltsim." & (nNextFltSimNo + 1).ToString & "]"
+                            listSource(i) = sFile & "[fltsim." & nNextFltSimNo.ToString & "]"
 
                             'Check if the "title" already exists
                             If CheckInList(GetCfgItem(listSource, 1, "title"), listDest) Then
@@ -599,7 +599,7 @@ Partial Class Main_Panel
 
             mnuFile_Reload.Enabled = (sLastFileLoaded <> "")
             fok = (listFP_Main.Count > 0)
-            mnuFile_Save.Enabled = (fok AndAlso (CheckForChanges("") Or bNewACList) AndAlso sCurrentFPFile <> "" AndAlso sLastFileLoaded.EndsWith(".txt", StringComparison.OrdinalIgnoreCase))
+            mnuFile_Save.Enabled = (fok AndAlso (Not CheckForChanges("") Or bNewACList) AndAlso sCurrentFPFile <> "" AndAlso sLastFileLoaded.EndsWith(".txt", StringComparison.OrdinalIgnoreCase))
             mnuFile_Merge.Enabled = fok
             mnuFile_SaveAs.Enabled = fok
             tbCheckVisit.Text = ""

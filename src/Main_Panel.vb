@@ -42,6 +42,7 @@ Partial Friend Class Main_Panel
     Private Const INI_LAST_ZIP_FILE As String = "Last Zip File"
     Private Const INI_MINIMUM_SITTIME As String = "Minimum Sit-time"
     Private Const INI_NO_AUTOMATIC_UPDATES As String = "No Automatic Updates"
+    Private Const INI_UPDATE_SERVER As String = "Update Server"
     Private Const INI_NO_BACKUPS As String = "No Backups"
     Private Const INI_NO_WARNINGS As String = "Suppress Warnings"
     Private Const INI_RELOAD_ON_STARTUP As String = "Reload on Startup"

@@ -430,7 +430,7 @@ Public Class SpecialLivery
                         ' With bUseACCfgCruiseSpeed set, the livery's own CRUISE_SPEED text is
                         ' converted to the cruise value.
                         If Common.bUseACCfgCruiseSpeed Then nCruise = Utilities.MakeInt(special.Cruise_Speed, "Repaint cruise speed") _
-                            Else nCruise = Common.listAC_Main(iSpecialLivery).Cruise
+                            Else nCruise = fileItem.Cruise
 
                         ' AndAlso means the AC list item is added only if aircraft.cfg was
                         ' written. The flight-plan loop then uses Common.nHighestACRefNo as the

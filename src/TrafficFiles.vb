@@ -531,11 +531,11 @@ Friend Module TrafficFiles
                                     If Not bRestoreCruiseSpeeds Then
                                         If bDeletedNotUsedAP Or bDeletedNotUsedFP Then
                                             sMsg &= " (contained unused airports/aircraft"
-                                        End If
-                                        If bFSXConvert Then
-                                            sMsg &= " which were not processed"
-                                        ElseIf TreeView.bChkUser1 Then
-                                            sMsg &= " which were removed"
+                                            If bFSXConvert Then
+                                                sMsg &= " which were not processed"
+                                            ElseIf TreeView.bChkUser1 Then
+                                                sMsg &= " which were removed"
+                                            End If
                                         End If
                                         If sMsg <> "" Then sMsg &= ")"
                                     End If

@@ -1,7 +1,8 @@
 #!/bin/sh
 # Starts the built AIFP2.exe under Mono with the host stand-ins of stubs/: on the first start it
 # copies the simulator installs (FS9, FSX, ProgramData) to Sims/ beside the exe, so runs never
-# change the repository; then it writes the registry values, the FSX.cfg path in AIFP.ini and
+# change the repository; then it writes the registry values, the FSX.cfg path and the update
+# server (update-server.sh) in AIFP.ini and
 # the C:\ProgramData link for FSX's scenery.cfg, and puts the desktop stand-in first on PATH.
 set -eu
 repo=$(cd "$(dirname "$0")/.." && pwd -P)
@@ -10,8 +11,18 @@ sims="$exe_dir/Sims"
 [ -d "$sims" ] || { mkdir -p "$sims"; cp -a "$repo/stubs/FS9" "$repo/stubs/FSX" "$repo/stubs/ProgramData" "$sims/"; }
 sh "$repo/stubs/setup-registry.sh" "$sims" >/dev/null
 cd "$exe_dir"
+# A new AIFP.ini keeps the program's default of drawing missing aircraft red: a missing key reads
+# as off, and the program itself saves that option (on) as "No-Show Missing ACs=True".
+[ -f AIFP.ini ] || printf 'No-Show Missing ACs=True\r\n' > AIFP.ini
 grep -q '^Manual Path to FSX.cfg=.' AIFP.ini 2>/dev/null || printf 'Manual Path to FSX.cfg=%s\r\n' "$sims/FSX/FSX.cfg" >> AIFP.ini
+# The update check (at every start unless "No Automatic Updates=True", and Help's "Check for
+# Update") asks "Update Server" instead of the maker's address: the stand-in of update-server.sh.
+grep -q '^Update Server=[^[:space:]]' AIFP.ini 2>/dev/null || { sed -i '/^Update Server=/d' AIFP.ini 2>/dev/null || :
+  printf 'Update Server=http://127.0.0.1:%s\r\n' "${AIFP_UPDATE_PORT:-8765}" >> AIFP.ini; }
 mkdir -p C: && ln -sfn "$sims/ProgramData" C:/ProgramData
 ln -sfn C:/ProgramData/Microsoft/FSX/scenery.cfg 'C:\ProgramData\Microsoft\FSX\scenery.cfg'
+# libgdiplus opens image files by their literal name (no MONO_IOMAP): the header logo
+# "<exe folder>\AIFP.gif" (or "\airlinelogo.gif") is linked under that name beside the exe folder.
+for f in AIFP.gif airlinelogo.gif; do ln -sfn "net48/$f" "../net48\\$f"; done
 export PATH="$repo/stubs/bin:$PATH" MONO_IOMAP=all
 if [ -z "${DISPLAY:-}" ]; then exec xvfb-run -a mono AIFP2.exe; else exec mono AIFP2.exe; fi

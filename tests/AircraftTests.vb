@@ -1,0 +1,580 @@
+''' <summary>
+''' Jobs 32-51: the aircraft list, the installed aircraft (aircraft.cfg, .mdl), missing aircraft
+''' and repaints, single and special liveries. Each test runs on a fresh copy of the simulator
+''' stand-ins with FS9 as target and the test set of tests/Data/aircraft (its aircraft list has
+''' installed, missing (AC#2), unused (AC#3) and duplicated (AC#5) titles). Dialogs are skipped by
+''' calling the code below them; private steps are reached by reflection.
+''' </summary>
+Public Class AircraftTests
+
+    Private Shared ReadOnly Data As String = Path.Combine(TestHome.Repo, "tests", "Data", "aircraft")
+    Private Const Flags As System.Reflection.BindingFlags = System.Reflection.BindingFlags.Instance Or
+        System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.NonPublic
+    Private sSims As String
+
+    ' Fresh stand-ins, FS9 as target, empty lists, a private Repaints folder.
+    Private Sub Reset()
+        TestHome.Prepare()
+        sSims = TestHome.Stubs()
+        Common.fTargetFSVer = Common.FSVER_FS9
+        Common.bTargetFSVerInstalled = True
+        Common.bBackupFiles = False
+        Common.bUseACCfgCruiseSpeed = False
+        Common.bAbort = False
+        Common.sLastSimObjectsFolder = ""
+        Common.listAC_Main.Clear()
+        Common.listFP_Main.Clear()
+        Common.listAP_Main.Clear()
+        Common.listMissingACs.Clear()
+        Common.listCfg.Clear()
+        Common.listRepaintZips.Clear()
+        Common.nHighestACRefNo = 0
+        Common.sFolder_Repaints = Path.Combine(sSims, "Repaints")
+        Directory.CreateDirectory(Common.sFolder_Repaints)
+    End Sub
+
+    ' The test set as the program parses it: aircraft lines, plan lines, aifp.cfg; aircraft paths
+    ' resolved for FS9 and the missing-aircraft list made, as after a load.
+    Private Sub LoadTestSet()
+        Dim sMsg As String = ""
+        Dim listReport As New List(Of String)
+        For Each sLine As String In File.ReadAllLines(Path.Combine(Data, "Aircraft_H7.txt"))
+            Dim ac As New listAC.ACListItem
+            Assert.True(File_Handling.ACListItemFromFileLine(sLine, ac, sMsg))
+            Common.listAC_Main.Add(ac)
+            If ac.RefNo > Common.nHighestACRefNo Then Common.nHighestACRefNo = ac.RefNo
+        Next
+        For Each sLine As String In File.ReadAllLines(Path.Combine(Data, "Flightplans_H7.txt")).Skip(1)
+            Dim fp As New ListFP.FPListItem
+            Assert.True(File_Handling.FPListItemFromFileLine(sLine, listReport, fp, Common.listAC_Main, Common.listAP_Main))
+            Common.listFP_Main.Add(fp)
+        Next
+        Utilities.ReadTextFile_List(Path.Combine(Data, "aifp.cfg"), Common.listCfg)
+        listAC.FindPathsToACs(Common.listAC_Main, FSVersion.FS9)
+        Common.FillMissingACsList()
+    End Sub
+
+    Private Function FS9Aircraft(ByVal sFolder As String) As String
+        Return Path.Combine(sSims, "FS9", "Aircraft", sFolder)
+    End Function
+
+    Private Shared Function Invoke(ByVal o As Object, ByVal t As Type, ByVal sName As String, ByVal ParamArray args() As Object) As Object
+        Return t.GetMethod(sName, Flags).Invoke(o, args)
+    End Function
+
+    Private Shared Function Plans(ByVal nRefNo As Integer) As List(Of String)
+        Return Common.listFP_Main.Where(Function(fp) fp.ACRefNo = nRefNo).Select(Function(fp) fp.ACReg).ToList
+    End Function
+
+    ' The repaint archive named in aifp.cfg [Repaints]: [fltsim.x].txt and a texture folder.
+    Private Shared Sub MakeRepaintZip(ByVal sZip As String)
+        Using zip As System.IO.Compression.ZipArchive = System.IO.Compression.ZipFile.Open(sZip, System.IO.Compression.ZipArchiveMode.Create)
+            System.IO.Compression.ZipFileExtensions.CreateEntryFromFile(zip, Path.Combine(Data, "fltsim_Iberia.txt"), "[fltsim.x].txt")
+            Using sw As New StreamWriter(zip.CreateEntry("texture.IBE/A321_T.bmp").Open)
+                sw.Write("texture stand-in")
+            End Using
+        End Using
+    End Sub
+
+    '--------------------------------------------------------------------------------------------
+    ' Job 32: FPE Aircraft > Load, Merge, Save As (LoadFile with only the aircraft list, SaveToFile
+    ' with bACOnly).
+    <Fact>
+    Public Sub Job32_LoadMergeAndSaveAircraftList()
+        Reset()
+        Dim sDir As String = Path.Combine(sSims, "lists")
+        Directory.CreateDirectory(sDir)
+        File.WriteAllLines(Path.Combine(sDir, "Aircraft_A.txt"), {"AC#3,490,""AI B747-400 Lufthansa""", "AC#1,400,""AI A319 British Airways"""})
+        File.WriteAllLines(Path.Combine(sDir, "Aircraft_B.txt"), {"AC#10,453,""AI B737-800 KLM"""})
+
+        Assert.True(File_Handling.LoadFile(Path.Combine(sDir, "Aircraft_A.txt"), Nothing, Common.listAC_Main, Nothing))
+        Assert.Equal({1, 3}, Common.listAC_Main.Select(Function(ac) ac.RefNo))
+        Assert.Equal(FS9Aircraft("AI_A319"), Common.listAC_Main(0).Path.Replace("\", "/"))
+        File_Handling.LoadFile(Path.Combine(sDir, "Aircraft_B.txt"), Nothing, Common.listAC_Main, Nothing)
+        Assert.Equal({1, 3, 10}, Common.listAC_Main.Select(Function(ac) ac.RefNo))
+
+        Dim sOut As String = Path.Combine(sDir, "Aircraft_Out.txt")
+        Assert.Equal(sOut, File_Handling.SaveToFile(sOut, False, Nothing, Nothing, True))
+        Assert.Equal({"AC#1,400,""AI A319 British Airways""", "AC#3,490,""AI B747-400 Lufthansa""", "AC#10,453,""AI B737-800 KLM"""},
+                     File.ReadAllLines(sOut))
+    End Sub
+
+    ' Job 33: FPE "Send Aircraft List to Text Editor" writes Work\Aircraft_TE.txt, hands it to the
+    ' desktop and reloads it; an untouched file gives back the same list.
+    <Fact>
+    Public Sub Job33_TextEditorFileReloadsTheSameList()
+        Reset()
+        LoadTestSet()
+        Dim listBefore As List(Of String) = Common.listAC_Main.Select(Function(ac) File_Handling.ACListItemToFileLine(ac)).ToList
+        Dim sFile As String = Path.Combine(TestHome.SP, "Work", "Aircraft_TE.txt")
+        Dim lstFile As New List(Of String)
+        For Each ac As listAC.ACListItem In Common.listAC_Main
+            lstFile.Add(File_Handling.ACListItemToFileLine(ac))
+        Next
+        Assert.True(Utilities.WriteTextFile_List(sFile, lstFile))
+
+        ' AC#2 is missing here, so only the path-less reload is asserted (no load report).
+        listAC.ClearACList(Common.listAC_Main)
+        Dim listAgain As New List(Of String)
+        Utilities.ReadTextFile_List(sFile, listAgain)
+        For Each sLine As String In listAgain
+            Dim ac As New listAC.ACListItem
+            Assert.True(File_Handling.ACListItemFromFileLine(sLine, ac, ""))
+            Common.listAC_Main.Add(ac)
+        Next
+        Assert.Equal(listBefore, Common.listAC_Main.Select(Function(ac) File_Handling.ACListItemToFileLine(ac)))
+        Assert.Equal(0, Common.nHighestACRefNo)
+    End Sub
+
+    ' Job 34: FPE Bulk-Add: CollectAircraft lists every installed title with its folder and
+    ' cruise; MakeACListItem in mode -2 adds them and refuses a title already in the list.
+    <Fact>
+    Public Sub Job34_BulkAddAddsInstalledTitlesOnce()
+        Reset()
+        Dim listAvailable As New List(Of ACFileItem)
+        Using frm As New CollectAircraft
+            Assert.Equal("", frm.MakeAircraftList(Nothing, Common.FSVER_FS9, listAvailable))
+        End Using
+        Assert.Equal(10, listAvailable.Count)
+        Dim acKLM As ACFileItem = listAvailable.First(Function(a) a.Title = "AI B737-800 KLM")
+        Assert.Equal(FS9Aircraft("AI_B737-800"), acKLM.Folder.Replace("\", "/"))
+        Assert.Equal(453, acKLM.Cruise)
+
+        Dim nRefNo As Integer = 20
+        Dim listErr As New List(Of String)
+        For Each ac As ACFileItem In listAvailable
+            Dim sErr As String = ""
+            listAC.MakeACListItem(Common.listAC_Main, nRefNo, ac.Cruise, ac.Title, ac.Folder, -2, sErr, False, False)
+            If sErr <> "" Then listErr.Add(sErr)
+            nRefNo += 1
+        Next
+        ' "AI A320 Lufthansa" is installed twice; the second one is refused.
+        Assert.Equal(9, Common.listAC_Main.Count)
+        Assert.Equal({"An aircraft with the title ""AI A320 Lufthansa"" is already in the Aircraft List"}, listErr)
+        Assert.Equal(29, Common.nHighestACRefNo)
+    End Sub
+
+    ' Job 35: Aircraft Editor, list side: add a title, modify an entry's number and cruise, and
+    ' re-point the plans of the old number (SwapFPACRefNo).
+    <Fact>
+    Public Sub Job35_EditorListSideAddsModifiesAndRepointsPlans()
+        Reset()
+        LoadTestSet()
+        Dim sMsg As String = ""
+        Assert.Equal(5, listAC.MakeACListItem(Common.listAC_Main, listAC.GetNextACRefNo, 490, "AI B747-400 British Airways",
+                                              FS9Aircraft("AI_B747-400"), -1, sMsg, False, True))
+        Assert.Equal(6, Common.listAC_Main(5).RefNo)
+
+        Assert.Equal(0, listAC.MakeACListItem(Common.listAC_Main, 9, 450, "AI A319 British Airways", FS9Aircraft("AI_A319"), 0, sMsg, False, True))
+        Assert.Equal("", sMsg)
+        ListFP.SwapFPACRefNo(Common.listFP_Main, 1, 9, False, False)
+        Assert.Equal({9, 450}, {Common.listAC_Main(0).RefNo, Common.listAC_Main(0).Cruise})
+        Assert.Equal({"G-EUPA", "G-EUPB"}, Plans(9))
+        Assert.Empty(Plans(1))
+
+        ' A number held by another entry is refused.
+        Assert.Equal(-1, listAC.MakeACListItem(Common.listAC_Main, 4, 450, "AI A319 British Airways", "", 0, sMsg, False, True))
+        Assert.Equal("AC#4 already exists in the Aircraft List", sMsg)
+    End Sub
+
+    ' Job 36: Aircraft Editor, file side: atc_id, cruise_speed and the FS9 model radius (4 bytes
+    ' at offset 28 of the .mdl named by model\Model.cfg) are written back.
+    <Fact>
+    Public Sub Job36_EditorFileSideWritesCfgAndModelRadius()
+        Reset()
+        Dim listCfgLines As New List(Of String)
+        Dim sTitle As String = "AI A319 British Airways"
+        Dim sFolder As String = AircraftCfg.GetAircraftCfgByTitle(listCfgLines, sTitle, Common.FSVER_FS9)
+        Assert.Equal(FS9Aircraft("AI_A319"), sFolder.Replace("\", "/"))
+        Assert.Equal(17, AircraftCfg.GetModelRadius(sFolder, listCfgLines, sTitle))
+
+        Assert.True(AircraftCfg.SaveAIDataItem(listCfgLines, sTitle, "atc_id", "G-EUPX", True))
+        Assert.True(AircraftCfg.SaveAircraftCfgItem(listCfgLines, "[reference speeds]", "cruise_speed", "450"))
+        Assert.True(AircraftCfg.SaveModelRadius(sFolder, listCfgLines, sTitle, 20))
+        Assert.True(AircraftCfg.SaveAircraftCfg(sFolder, listCfgLines))
+
+        Dim listAgain As New List(Of String)
+        Assert.True(AircraftCfg.GetAircraftCfgByPath(sFolder, listAgain))
+        Assert.Equal("G-EUPX", AircraftCfg.GetAIDataItem(listAgain, sTitle, "atc_id"))
+        Assert.Equal("D-AIPA", AircraftCfg.GetAIDataItem(listAgain, "AI A320 Lufthansa", "atc_id"))
+        Assert.Equal(450, AircraftCfg.GetCruiseSpeed(listAgain))
+        Dim aMdl() As Byte = File.ReadAllBytes(Path.Combine(FS9Aircraft("AI_A319"), "model", "AI_A319.mdl"))
+        Assert.Equal(20, BitConverter.ToInt32(aMdl, 28))
+        Assert.Equal(20, AircraftCfg.GetModelRadius(sFolder, listAgain, sTitle))
+        Assert.EndsWith("texture.BA/Thumbnail.jpg", AircraftCfg.GetImageFilePath(sFolder, listAgain, sTitle).Replace("\", "/"))
+    End Sub
+
+    ' Job 37: Substitute (MissingACs): the [seek] criteria of aifp.cfg list the installed
+    ' candidates; choosing one replaces the missing entry's title and folder, keeps its number and
+    ' cruise, and drops it from the missing list.
+    <Fact>
+    Public Sub Job37_SubstituteReplacesTheMissingEntry()
+        Reset()
+        LoadTestSet()
+        Assert.Equal({"AI A321 Iberia"}, Common.listMissingACs.Select(Function(m) m.Title))
+        Using frm As New MissingACs
+            Assert.False(frm.SubstituteAC(1, New System.Drawing.Point(-1, -1), True))
+            Try
+                Dim dlg As SelectFromList = CType(GetType(SelectFromList).GetField("frmListSelect", Flags).GetValue(Nothing), SelectFromList)
+                Assert.Equal({"AI A319 British Airways", "AI A320 British Airways", "AI B747-400 British Airways"},
+                             dlg.lbList.Items.Cast(Of String))
+                dlg.lbList.SelectedIndex = 1
+                dlg.btnGo.PerformClick()
+            Finally
+                SelectFromList.CloseDialog()
+            End Try
+        End Using
+        Dim ac As listAC.ACListItem = Common.listAC_Main(1)
+        Assert.Equal({"2", "AI A320 British Airways", "450"}, {ac.RefNo.ToString, ac.Title, ac.Cruise.ToString})
+        Assert.Equal(FS9Aircraft("AI_A320"), ac.Path.Replace("\", "/"))
+        Assert.Empty(Common.listMissingACs)
+    End Sub
+
+    ' Job 38: Re-Number: from a start number, by title, and from a selected entry on; the plans'
+    ' AC# follow.
+    <Fact>
+    Public Sub Job38_RenumberRewritesAircraftAndPlanNumbers()
+        Reset()
+        LoadTestSet()
+        listAC.RenumberAircraftFrom(10, 0, False)
+        Assert.Equal({10, 11, 12, 13, 14}, Common.listAC_Main.Select(Function(ac) ac.RefNo))
+        Assert.Equal({10, 10, 11, 13, 14}, Common.listFP_Main.Select(Function(fp) fp.ACRefNo))
+
+        ' By title, then the list is in number order again.
+        listAC.RenumberAircraftFrom(1, 0, True)
+        Assert.Equal({"AI A319 British Airways", "AI A320 Lufthansa", "AI A321 Iberia", "AI B737-800 Delta", "AI B747-400 Lufthansa"},
+                     Common.listAC_Main.Select(Function(ac) ac.Title))
+        Assert.Equal({1, 2, 3, 4, 5}, Common.listAC_Main.Select(Function(ac) ac.RefNo))
+        Assert.Equal({"G-EUPA", "G-EUPB"}, Plans(1))
+        Assert.Equal({"D-AIPA"}, Plans(2))
+        Assert.Equal({"EC-JDR"}, Plans(3))
+
+        ' From the fourth entry on; the first three keep their numbers.
+        listAC.RenumberAircraftFrom(40, 3, False)
+        Assert.Equal({1, 2, 3, 40, 41}, Common.listAC_Main.Select(Function(ac) ac.RefNo))
+        Assert.Equal({"N371DA"}, Plans(40))
+    End Sub
+
+    ' Job 39: Restore Cruise Speeds takes [reference speeds] cruise_speed of each installed title.
+    <Fact>
+    Public Sub Job39_RestoreCruiseSpeedsFromAircraftCfg()
+        Reset()
+        Dim sMsg As String = ""
+        listAC.MakeACListItem(Common.listAC_Main, 1, 300, "AI A319 British Airways", "", -1, sMsg, False, False)
+        listAC.MakeACListItem(Common.listAC_Main, 2, 300, "ai b747-400 lufthansa", "", -1, sMsg, False, False)
+        listAC.RestoreCruiseSpeeds()
+        Assert.Equal({447, 490}, Common.listAC_Main.Select(Function(ac) ac.Cruise))
+        Assert.Equal({"AI A319 British Airways", "AI B747-400 Lufthansa"}, Common.listAC_Main.Select(Function(ac) ac.Title))
+        Assert.Equal(FS9Aircraft("AI_B747-400"), Common.listAC_Main(1).Path.Replace("\", "/"))
+    End Sub
+
+    ' Job 40: remove unused (the numbers the plans use are kept), selected and all aircraft.
+    <Fact>
+    Public Sub Job40_RemoveUnusedSelectedAndAllAircraft()
+        Reset()
+        LoadTestSet()
+        Dim listUsed As New List(Of Integer)
+        For Each fp As ListFP.FPListItem In Common.listFP_Main
+            File_Handling.ListUsedACandAP(fp, listUsed, Nothing, False)
+        Next
+        listAC.DeleteACListItem_List(Common.listAC_Main, listUsed, False)
+        Assert.Equal({1, 2, 4, 5}, Common.listAC_Main.Select(Function(ac) ac.RefNo))
+
+        listAC.DeleteACListItem_RefNo(Common.listAC_Main, 4, True)
+        Assert.Equal({1, 2, 5}, Common.listAC_Main.Select(Function(ac) ac.RefNo))
+
+        listAC.DeleteACListItem_List(Common.listAC_Main, New List(Of Integer) From {1, 5}, True)
+        Assert.Equal({2}, Common.listAC_Main.Select(Function(ac) ac.RefNo))
+
+        listAC.ClearACList(Common.listAC_Main)
+        Assert.Empty(Common.listAC_Main)
+        Assert.Equal(1, listAC.GetNextACRefNo)
+    End Sub
+
+    ' Job 41: Replace: the entry is removed and its plans use the other AC#.
+    <Fact>
+    Public Sub Job41_ReplaceRepointsPlansToAnotherNumber()
+        Reset()
+        LoadTestSet()
+        listAC.DeleteACListItem_Index(Common.listAC_Main, listAC.GetACListIndex_RefNo(Common.listAC_Main, 5), True)
+        ListFP.SwapFPACRefNo(Common.listFP_Main, 5, 1, False, False)
+        Assert.Equal(-1, listAC.GetACListIndex_RefNo(Common.listAC_Main, 5))
+        Assert.Equal({"G-EUPA", "G-EUPB", "D-AIPA"}, Plans(1))
+    End Sub
+
+    ' Job 42: Delete (lbAC context menu): the title's [fltsim.N] section leaves its aircraft.cfg,
+    ' the other sections stay, and the entry becomes missing.
+    <Fact>
+    Public Sub Job42_DeleteRemovesTheTitlesFltsimSection()
+        Reset()
+        LoadTestSet()
+        Dim oAC As listAC.ACListItem = Common.listAC_Main(2)
+        Dim listLines As New List(Of String)
+        Assert.True(AircraftCfg.GetAircraftCfgByPath(oAC.Path, listLines))
+        Dim iSection As Integer = AircraftCfg.FindAIData(listLines, oAC.Title)
+        For i As Integer = Utilities.FindCfgSectionEnd(listLines, iSection) To iSection Step -1
+            listLines.RemoveAt(i)
+        Next
+        Assert.True(AircraftCfg.SaveAircraftCfg(oAC.Path, listLines))
+
+        Dim listTitles As New List(Of String)
+        Dim listAgain As New List(Of String)
+        AircraftCfg.GetAircraftCfgByPath(FS9Aircraft("AI_B747-400"), listAgain)
+        AircraftCfg.GetAITitles(listAgain, listTitles)
+        Assert.Equal({"AI B747-400 British Airways"}, listTitles)
+        Assert.Equal(490, AircraftCfg.GetCruiseSpeed(listAgain))
+        listAC.FindPathsToACs(Common.listAC_Main, FSVersion.FS9)
+        Assert.Equal("", Common.listAC_Main(2).Path)
+    End Sub
+
+    ' Job 43: Check for missing aircraft and textures.
+    <Fact>
+    Public Sub Job43_CheckMissingFindsTitlesAndTextureFolders()
+        Reset()
+        LoadTestSet()
+        Dim listTitles As New List(Of String)
+        Dim listTextures As New List(Of String)
+        Common.CheckMissingACs(listTitles, listTextures, Common.FSVER_FS9)
+        Assert.Equal({"AI A321 Iberia"}, listTitles)
+        Assert.Equal({"texture.DAL (AI B737-800 Delta)"}, listTextures)
+    End Sub
+
+    ' Job 44 rests on this: the installed-title scan keeps every copy of a title (one per folder),
+    ' and lookups by title take the first.
+    <Fact>
+    Public Sub Job44_DuplicateInstalledTitlesAreKeptPerFolder()
+        Reset()
+        Dim listAll As New List(Of ACFileItem)
+        Using frm As New CollectAircraft
+            frm.MakeAircraftList(Nothing, Common.FSVER_FS9, listAll)
+        End Using
+        Dim listDup As List(Of ACFileItem) = listAll.Where(Function(a) a.Title = "AI A320 Lufthansa").ToList
+        Assert.Equal({"AI_A319", "AI_A320"}, listDup.Select(Function(a) Utilities.GetLastPathElement(a.Folder)).OrderBy(Function(s) s))
+        Assert.Equal(1, listAll.GroupBy(Function(a) a.Title.ToUpperInvariant).Count(Function(g) g.Count > 1))
+        Using frm As New CollectAircraft
+            Assert.Same(listDup(0), frm.GetACFileItem("ai a320 LUFTHANSA", listAll))
+        End Using
+    End Sub
+
+    ' Job 45: the missing list carries the plans' registrations and the aifp.cfg [Repaints] data
+    ' (title in archive|archive|fltsim file|source|URL); a new zip in the Repaints folder makes the
+    ' archive available.
+    <Fact>
+    Public Sub Job45_MissingListReadsRepaintsSectionAndArchives()
+        Reset()
+        LoadTestSet()
+        Dim ma As MissingAC = Common.listMissingACs.Single
+        Assert.Equal({"AI A321 Iberia", "2", "1", "  (EC-JDR)"}, {ma.Title, ma.RefNo.ToString, ma.Index.ToString, ma.RegNos})
+
+        Assert.True(Common.ScanRepaints(False))
+        ma = Common.listMissingACs.Single
+        Assert.Equal({"AI A321 Iberia", "Iberia_A321.zip", "[fltsim.x].txt", "Test repaints", "http://repaints.example/Iberia_A321.zip"},
+                     {ma.TitleInArchive, ma.ArchiveName, ma.FltSimFile, ma.GetFrom, ma.URL})
+        Assert.False(ma.ArchiveAvailable)
+
+        Assert.False(Common.NewRepaints())
+        MakeRepaintZip(Path.Combine(Common.sFolder_Repaints, "Iberia_A321.zip"))
+        Assert.True(Common.NewRepaints())
+        Assert.False(Common.NewRepaints())
+        Common.ScanRepaints(False)
+        Assert.True(Common.listMissingACs.Single.ArchiveAvailable)
+        Assert.False(Common.listMissingACs.Single.RepaintAvailable)
+    End Sub
+
+    ' Job 46 rests on this: only http, https and ftp addresses are handed to the browser.
+    <Fact>
+    Public Sub Job46_DownloadAcceptsOnlyWebAddresses()
+        Dim bWeb = Function(s As String) CBool(Invoke(Nothing, GetType(MissingACs), "IsWebUrl", s))
+        Assert.True(bWeb("http://repaints.example/Iberia_A321.zip"))
+        Assert.True(bWeb(" https://repaints.example/a.zip "))
+        Assert.True(bWeb("ftp://repaints.example/a.zip"))
+        Assert.False(bWeb("file:///tmp/a.zip"))
+        Assert.False(bWeb("Iberia_A321.zip"))
+        Assert.False(bWeb(""))
+    End Sub
+
+    ' Job 47: a repaint archive in the Repaints folder is unpacked and staged as
+    ' Repaints\<title>\[fltsim.x].txt plus its texture folder.
+    <Fact>
+    Public Sub Job47_ArchiveIsStagedUnderTheAircraftTitle()
+        Reset()
+        LoadTestSet()
+        MakeRepaintZip(Path.Combine(Common.sFolder_Repaints, "Iberia_A321.zip"))
+        Assert.True(Common.ScanRepaints(True))
+        Dim sStaged As String = Path.Combine(Common.sFolder_Repaints, "AI A321 Iberia")
+        Assert.True(File.Exists(Path.Combine(sStaged, "texture.IBE", "A321_T.bmp")))
+        Dim listFltsim As New List(Of String)
+        Utilities.ReadTextFile_List(Path.Combine(sStaged, "[fltsim.x].txt"), listFltsim)
+        Assert.Equal("[fltsim.x]", listFltsim(0))
+        Assert.Equal("IBE", Utilities.GetCfgItem(listFltsim, 0, "texture"))
+        Assert.True(Common.listMissingACs.Single.RepaintAvailable)
+        Assert.False(Directory.Exists(Path.Combine(Common.sFolder_Repaints, "Iberia_A321_Unzip")))
+    End Sub
+
+    ' Job 48: Install: the staged repaint goes into the aircraft whose .air file and model folder
+    ' it names, as the next [fltsim.N] with the package's [main] airline data and its own
+    ' texture folder; the entry gets that folder and the staged copy is removed.
+    <Fact>
+    Public Sub Job48_InstallAddsNextFltsimSectionAndTexture()
+        Reset()
+        LoadTestSet()
+        MakeRepaintZip(Path.Combine(Common.sFolder_Repaints, "Iberia_A321.zip"))
+        Common.ScanRepaints(True)
+        Using frm As New MissingACs
+            Assert.True(frm.InstallRepaint(Common.listMissingACs.Single, False))
+        End Using
+        Dim sFolder As String = FS9Aircraft("AI_A320")
+        Dim listLines As New List(Of String)
+        AircraftCfg.GetAircraftCfgByPath(sFolder, listLines)
+        Dim iSection As Integer = AircraftCfg.FindAIData(listLines, "AI A321 Iberia")
+        Assert.Equal("[fltsim.3]", listLines(iSection))
+        Assert.Equal({"A320", "IBE", "EC-JDR", "Speedbird", "BAW", "British Airways"},
+                     {"sim", "texture", "atc_id", "atc_airline", "atc_parking_codes", "ui_variation"}.Select(Function(s) Utilities.GetCfgItem(listLines, iSection, s)))
+        Assert.Equal(3, AircraftCfg.FindAIData(listLines, "AI A320 British Airways"))
+        Assert.True(File.Exists(Path.Combine(sFolder, "texture.IBE", "A321_T.bmp")))
+        Assert.Equal(sFolder, Common.listAC_Main(1).Path.Replace("\", "/"))
+        Assert.Empty(Common.listMissingACs)
+        Assert.False(Directory.Exists(Path.Combine(Common.sFolder_Repaints, "AI A321 Iberia")))
+    End Sub
+
+    ' Job 50: Add Single Livery: the plans with the registration get a new entry made from the
+    ' chosen aircraft, its title suffixed with the registration when the repaint is not installed.
+    <Fact>
+    Public Sub Job50_SingleLiveryAddsEntryAndRepointsItsPlans()
+        Reset()
+        LoadTestSet()
+        Dim listTitles As New List(Of String)
+        Dim listCandidates As New List(Of Object)
+        Common.ListACsWithRegNo("n371da", listTitles, listCandidates)
+        Assert.Equal({"AI B737-800 Delta"}, listTitles)
+        Using frm As New Main_Panel
+            GetType(Main_Panel).GetField("sRegNo_SingleLivery", Flags).SetValue(frm, New String() {"N371DA"})
+            GetType(Main_Panel).GetField("bSLInstalled", Flags).SetValue(frm, False)
+            Assert.True(CBool(Invoke(frm, GetType(Main_Panel), "DoSingleLivery", listCandidates, New List(Of Integer) From {0})))
+        End Using
+        Dim ac As listAC.ACListItem = Common.listAC_Main.Last
+        Assert.Equal({"6", "AI B737-800 Delta-N371DA", "453"}, {ac.RefNo.ToString, ac.Title, ac.Cruise.ToString})
+        Assert.Equal({"N371DA"}, Plans(6))
+        Assert.Empty(Plans(4))
+    End Sub
+
+    ' Job 51: Add Special Liveries: both [SpecialLivery.N] records are listed; installing one makes
+    ' Texture.<Livery_Name> and the next [Fltsim.N] in the base aircraft's aircraft.cfg, a new
+    ' entry with the base aircraft's cruise, and re-points the plans with its registration.
+    <Fact>
+    Public Sub Job51_SpecialLiveryWritesFltsimTextureAndEntry()
+        Reset()
+        LoadTestSet()
+        Dim sTexture As String = Path.Combine(sSims, "Star Alliance textures")
+        Directory.CreateDirectory(sTexture)
+        File.WriteAllText(Path.Combine(sTexture, "A320_T.bmp"), "texture stand-in")
+
+        Dim sBase As String = Common.listAC_Main(4).Path.Replace("\", "/")
+        Dim listLines As New List(Of String)
+        AircraftCfg.GetAircraftCfgByPath(sBase, listLines)
+        Dim nNext As Integer = Common.NextFltSimItem(listLines, 0)
+
+        SpecialLivery.open(Path.Combine(Data, "SpecialLiveries_H7.cfg"))
+        Dim frm As SpecialLivery = CType(GetType(SpecialLivery).GetField("frmSpecialLivery", Flags).GetValue(Nothing), SpecialLivery)
+        Try
+            Assert.Equal(2, frm.lbSL.Items.Count)
+            Dim special As Object = frm.lbSL.Items(1)
+            Assert.Equal("Lufthansa A320 (Star Alliance)", special.GetType.GetField("Title", Flags).GetValue(special))
+            special.GetType.GetField("Path_Texture", Flags).SetValue(special, sTexture)
+            frm.lbSL.SelectedIndex = 1
+
+            Dim listTitles As New List(Of String)
+            Dim listCandidates As New List(Of Object)
+            Common.ListACsWithRegNo("D-AIPA", listTitles, listCandidates)
+            Assert.Equal({"AI A320 Lufthansa"}, listTitles)
+            Assert.True(CBool(Invoke(frm, GetType(SpecialLivery), "DoSpecialLivery", listCandidates, New List(Of Integer) From {0})))
+            Assert.Equal(1, frm.lbSL.Items.Count)
+        Finally
+            SpecialLivery.CloseDialog()
+        End Try
+
+        listLines.Clear()
+        AircraftCfg.GetAircraftCfgByPath(sBase, listLines)
+        Dim iSection As Integer = AircraftCfg.FindAIData(listLines, "Lufthansa A320 (Star Alliance)")
+        Assert.Equal("[Fltsim." & nNext.ToString & "]", listLines(iSection))
+        Assert.Equal({"Lufthansa", "Lufthansa", "DLH", "Star Alliance"},
+                     {"atc_airline", "ui_variation", "atc_parking_codes", "texture"}.Select(Function(s) Utilities.GetCfgItem(listLines, iSection, s)))
+        Assert.True(File.Exists(Path.Combine(sBase, "Texture.Star Alliance", "A320_T.bmp")))
+        ' The cruise is the base aircraft's (AC#5, 460 kts), not that of the list entry at the
+        ' livery's position in its own list.
+        Dim ac As listAC.ACListItem = Common.listAC_Main.Last
+        Assert.Equal({"6", "Lufthansa A320 (Star Alliance)", "460"}, {ac.RefNo.ToString, ac.Title, ac.Cruise.ToString})
+        Assert.Equal({"D-AIPA"}, Plans(6))
+    End Sub
+
+    '--------------------------------------------------------------------------------------------
+    ' Rules the jobs rest on.
+
+    ' [fltsim.N] numbering: the next free number is one above the highest, whatever the gaps or
+    ' case, and the insert point is the end of the last [fltsim.] section.
+    <Fact>
+    Public Sub FltsimNumberingIsOneAboveTheHighest()
+        Dim iEnd As Integer
+        Dim listLines As New List(Of String) From {"[fltsim.0]", "title=A", "", "[FLTSIM.3]", "title=B", "[fltsim.1]", "title=C", "", "[general]", "category=airplane"}
+        Assert.Equal(4, Common.NextFltSimItem(listLines, iEnd))
+        Assert.Equal(7, iEnd)
+        Assert.Equal(0, Common.NextFltSimItem(New List(Of String) From {"[general]", "category=airplane"}, iEnd))
+        Assert.Equal(0, iEnd)
+    End Sub
+
+    ' Titles match ordinally ignoring case in the list, in aircraft.cfg and among installed
+    ' aircraft; a duplicate title is added with a warning, or refused in bulk mode (-2); a
+    ' duplicate number is always refused.
+    <Fact>
+    Public Sub TitleMatchingIgnoresCase()
+        Reset()
+        LoadTestSet()
+        Assert.Equal(1, listAC.GetACListIndex_Title(Common.listAC_Main, "ai a321 IBERIA"))
+        Assert.Equal(0, listAC.GetACListItem_Title(Common.listAC_Main, "AI A999").RefNo)
+        Dim listLines As New List(Of String)
+        AircraftCfg.GetAircraftCfgByPath(FS9Aircraft("AI_A320"), listLines)
+        Assert.Equal(AircraftCfg.FindAIData(listLines, "AI A320 Air France"), AircraftCfg.FindAIData(listLines, "ai a320 air FRANCE"))
+        Assert.Equal(-1, AircraftCfg.FindAIData(listLines, "AI A320 Air Franc"))
+
+        Dim sMsg As String = ""
+        Assert.Equal(5, listAC.MakeACListItem(Common.listAC_Main, 7, 447, " ai a320 LUFTHANSA ", "", -1, sMsg, False, False))
+        Assert.Equal("An aircraft with the title ""ai a320 LUFTHANSA"" is already in the Aircraft List", sMsg)
+        Assert.Equal(-1, listAC.MakeACListItem(Common.listAC_Main, 8, 447, "AI A320 Lufthansa", "", -2, sMsg, False, False))
+        Assert.Equal(-1, listAC.MakeACListItem(Common.listAC_Main, 3, 447, "AI A320 Air France", "", -1, sMsg, False, False))
+        Assert.Equal("AC#3 already exists in the Aircraft List", sMsg)
+        Assert.Equal(6, Common.listAC_Main.Count)
+    End Sub
+
+    ' The search criteria of Common.ListOfSelectedACs: "field=value" per [fltsim] field (Callsign,
+    ' Airline and ICAO match as substrings), a bare value against every field, "*" for all, and
+    ' criteria separated by "|" each adding their matches. Each title is listed once, sorted.
+    <Fact>
+    Public Sub SearchCriteriaOfListOfSelectedACs()
+        Reset()
+        Dim listFound As New List(Of String)
+        Dim onGo As Common.OnGo = Function(ByRef listCand As List(Of Object), ByRef indices As List(Of Integer))
+                                      listFound = listCand.Select(Function(o) CType(o, ACFileItem).Title).ToList
+                                      Return False
+                                  End Function
+        Dim search = Function(sCriteria As String) As List(Of String)
+                         Dim listCand As New List(Of Object)
+                         Try
+                             Common.ListOfSelectedACs("Search", "Go", New System.Drawing.Point(-1, -1), True, listCand, sCriteria, onGo)
+                         Finally
+                             SelectFromList.CloseDialog()
+                         End Try
+                         Return listFound
+                     End Function
+
+        Assert.Equal({"AI A319 British Airways", "AI A320 British Airways", "AI B747-400 British Airways"}, search("Callsign=speedbird"))
+        Assert.Equal({"AI A320 Lufthansa", "AI B747-400 Lufthansa"}, search("Airline=hans"))
+        Assert.Equal({"AI B737-800 KLM"}, search("ICAO=KLM"))
+        Assert.Equal({"AI A320 Air France"}, search("title=ai a320 air france"))
+        Assert.Empty(search("title=AI A320"))
+        Assert.Equal({"AI B737-800 Delta"}, search("Delta Air Lines"))
+        Assert.Equal({"AI A319 British Airways", "AI A320 British Airways", "AI B737-800 KLM", "AI B747-400 British Airways"},
+                     search("Callsign=Speedbird|KLM"))
+        Assert.Equal(9, search("*").Count)
+    End Sub
+
+End Class
