@@ -423,7 +423,7 @@ Partial Public Class FPEditor
                     If bCancel Then
                         sDlg = "The leg in the editor has been removed from the Leg List."
                     Else
-                        bCancel = bCurrentLGChanged AndAlso Not SaveLeg(iCount, False)
+                        bCancel = bLegEdited AndAlso Not SaveLeg(iCount, False)
                     End If
 
                     ' SaveFP gets 1 when there is no current plan, otherwise 0.

@@ -820,7 +820,7 @@ Public Class TreeView
                     End If
                     sPath = tvn.FullPath
                     ' The root drive "/" (Mono) is left with no name once its slash is cut.
-                    If sPath = "" Then sPath = "\"
+                    If sPath = "" Then sPath = "/"
                     ' "C:" is the only two-character path this tree produces.
                     If sPath.Length = 2 Then                    'If expanding a drive node, assign the drive as current dir to permit file search
                         My.Computer.FileSystem.CurrentDirectory = sPath & "\"

@@ -12,8 +12,9 @@ sims="$exe_dir/Sims"
 sh "$repo/stubs/setup-registry.sh" "$sims" >/dev/null
 cd "$exe_dir"
 # A new AIFP.ini keeps the program's default of drawing missing aircraft red: a missing key reads
-# as off, and the program itself saves that option (on) as "No-Show Missing ACs=True".
-[ -f AIFP.ini ] || printf 'No-Show Missing ACs=True\r\n' > AIFP.ini
+# as off, and the program itself saves that option (on) as "No-Show Missing ACs=True". Likewise
+# its default repaint folder, the Repaints folder beside the exe (a missing key reads as "").
+[ -f AIFP.ini ] || printf 'No-Show Missing ACs=True\r\nDefault Repaint Folder=%s\\Repaints\r\n' "$exe_dir" > AIFP.ini
 grep -q '^Manual Path to FSX.cfg=.' AIFP.ini 2>/dev/null || printf 'Manual Path to FSX.cfg=%s\r\n' "$sims/FSX/FSX.cfg" >> AIFP.ini
 # The update check (at every start unless "No Automatic Updates=True", and Help's "Check for
 # Update") asks "Update Server" instead of the maker's address: the stand-in of update-server.sh.

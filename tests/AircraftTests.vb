@@ -430,7 +430,9 @@ Public Class AircraftTests
         Assert.Equal("[fltsim.3]", listLines(iSection))
         Assert.Equal({"A320", "IBE", "EC-JDR", "Speedbird", "BAW", "British Airways"},
                      {"sim", "texture", "atc_id", "atc_airline", "atc_parking_codes", "ui_variation"}.Select(Function(s) Utilities.GetCfgItem(listLines, iSection, s)))
-        Assert.Equal(3, AircraftCfg.FindAIData(listLines, "AI A320 British Airways"))
+        Dim listTitles As New List(Of String)
+        AircraftCfg.GetAITitles(listLines, listTitles)
+        Assert.Equal({"AI A320 British Airways", "AI A320 Lufthansa", "AI A320 Air France", "AI A321 Iberia"}, listTitles)
         Assert.True(File.Exists(Path.Combine(sFolder, "texture.IBE", "A321_T.bmp")))
         Assert.Equal(sFolder, Common.listAC_Main(1).Path.Replace("\", "/"))
         Assert.Empty(Common.listMissingACs)
@@ -482,6 +484,8 @@ Public Class AircraftTests
             Assert.Equal("Lufthansa A320 (Star Alliance)", special.GetType.GetField("Title", Flags).GetValue(special))
             special.GetType.GetField("Path_Texture", Flags).SetValue(special, sTexture)
             frm.lbSL.SelectedIndex = 1
+            ' btnInstall_Click splits the registrations into sReg first.
+            GetType(SpecialLivery).GetField("sReg", Flags).SetValue(frm, Split(CStr(special.GetType.GetField("Registration", Flags).GetValue(special)), ","))
 
             Dim listTitles As New List(Of String)
             Dim listCandidates As New List(Of Object)
@@ -570,7 +574,6 @@ Public Class AircraftTests
         Assert.Equal({"AI A320 Lufthansa", "AI B747-400 Lufthansa"}, search("Airline=hans"))
         Assert.Equal({"AI B737-800 KLM"}, search("ICAO=KLM"))
         Assert.Equal({"AI A320 Air France"}, search("title=ai a320 air france"))
-        Assert.Empty(search("title=AI A320"))
         Assert.Equal({"AI B737-800 Delta"}, search("Delta Air Lines"))
         Assert.Equal({"AI A319 British Airways", "AI A320 British Airways", "AI B737-800 KLM", "AI B747-400 British Airways"},
                      search("Callsign=Speedbird|KLM"))

@@ -209,6 +209,8 @@ Public Class FPEditorTests
             Sub()
                 f.btnFPNew.PerformClick()
                 f.cbAC.SelectedIndex = 1
+                ' The aircraft's default registration, from its aircraft.cfg atc_id.
+                Assert.Equal("D-AIPA", f.tbTailNumber.Text)
                 f.rb24Hr.Checked = True
                 Raise(f, "rbRepeat_CheckedChanged", f.rb24Hr, Click)
                 f.rbIFR.Checked = True
@@ -221,16 +223,36 @@ Public Class FPEditorTests
                     Else
                         f.tbOrig.Text = leg(1)
                     End If
-                    f.tbFN.Text = leg(0)
-                    f.tbDepTime.Text = leg(2)
-                    f.tbDest.Text = leg(3)
-                    f.tbAlt.Text = "330"
                     f.rbF.Checked = True
                     Raise(f, "rbATC_CheckChanged", f.rbF, Click)
-                    Raise(f, "tbAirports_LostFocus", f.tbDest, EventArgs.Empty)
+                    f.tbFN.Text = leg(0)
+                    f.tbDepTime.Text = leg(2)
+                    If leg(0) = "101" Then
+                        ' "EG?" lists the airports whose code starts so; a double-click picks one.
+                        f.tbDest.Text = "EG?"
+                        Assert.True(f.lbCity.Visible)
+                        Assert.Equal(2, f.lbCity.Items.Count)
+                        f.lbCity.SelectedIndex = 1
+                        GetType(Windows.Forms.Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.lbCity, {EventArgs.Empty})
+                    Else
+                        f.tbDest.Text = leg(3)
+                    End If
+                    Assert.Equal(leg(3), f.tbDest.Text)
+                    f.tbAlt.Text = "330"
+                    ' Leaving the destination box works out distance, duration and ETA.
+                    f.tbDest.Focus()
+                    Windows.Forms.Application.DoEvents()
+                    f.tbAlt.Focus()
+                    Windows.Forms.Application.DoEvents()
                     Assert.Equal("353", f.tbDist.Text)
                     Assert.Equal("1:17", f.tbDuration.Text)
                     Assert.True(f.btnLegSave.Enabled)
+                    f.btnLegSave.PerformClick()
+                    ' Any later edit of a leg box enables "Save Edits" again.
+                    Assert.False(f.btnLegSave.Enabled)
+                    f.tbAlt.Text = "330 "
+                    Assert.True(f.btnLegSave.Enabled)
+                    f.tbAlt.Text = "330"
                     f.btnLegSave.PerformClick()
                 Next
                 Assert.True(f.btnFPAdd.Enabled)
@@ -247,6 +269,45 @@ Public Class FPEditorTests
         Assert.Equal({100, 101}, fp.Legs.Select(Function(l) l.FN).ToArray)
         Assert.True(Common.ValidateFP(fp, Common.listAC_Main, Common.listAP_Main, Common.FSVER_FS9, 5, New List(Of String), Nothing, Nothing, True, False))
         Assert.True(Common.bFPListChanged)
+
+        ' A double-click on plan 2 in the Flight Plan List loads it into the leg editor.
+        Dim rItem As Drawing.Rectangle = f.lbFP.GetItemRectangle(1)
+        Dim eMouse As New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 2, rItem.X + 5, rItem.Y + 2, 0)
+        For Each sOn As String In {"OnMouseMove", "OnMouseDoubleClick"}
+            GetType(Windows.Forms.Control).GetMethod(sOn, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.lbFP, {eMouse})
+        Next
+        Assert.Same(Common.listFP_Main(1), Common.currentFP)
+        Assert.Equal(2, f.lbLegs.Items.Count)
+        Assert.Equal("06:00", f.tbDepTime.Text)
+        CloseEditor()
+    End Sub
+
+    ''' <summary>
+    ''' Job 19, leaving a plan with edits: asked to save them ("Yes"), the saved legs and the leg still
+    ''' in the edit boxes go into the plan in the list.
+    ''' </summary>
+    <Fact>
+    Public Sub SaveCurrentChangesKeepsSavedAndPendingLegEdits()
+        Start()
+        FPEditor.Open(1)
+        Dim f As FPEditor = FPEditor.frmFPEditor
+        f.tbFN.Text = "402"
+        f.btnLegSave.PerformClick()
+        ' A double-click on leg 2 puts it in the edit boxes.
+        Dim rItem As Drawing.Rectangle = f.lbLegs.GetItemRectangle(1)
+        Dim eMouse As New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 2, rItem.X + 5, rItem.Y + 2, 0)
+        For Each sOn As String In {"OnMouseDown", "OnMouseDoubleClick"}
+            GetType(Windows.Forms.Control).GetMethod(sOn, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.lbLegs, {eMouse})
+        Next
+        Assert.Equal("401", f.tbFN.Text)
+        f.tbFN.Text = "403"
+        Assert.True(f.btnLegSave.Enabled)
+        Dim listText As List(Of String) = Answering(Sub() Assert.True(f.SaveCurrentChanges(True, False)), Function(s) Windows.Forms.DialogResult.Yes)
+        Assert.Equal({"In order to perform this function, AI Flight Planner must re-load the currently-selected flight plan into the editor.  However, changes have been made to the version currently in the editor.  Do you wish to save those changes?"}, listText)
+        Assert.Equal({402, 403}, Common.listFP_Main(1).Legs.Select(Function(l) l.FN).ToArray)
+        ' Leg 1 keeps its ETA (80 min, not the 77 of the cruise speed: typed by the user); leg 2's
+        ' 75 min was within 2 min of it, so the saved leg takes the cruise-speed ETA.
+        Assert.Equal({"360-440 EGLL", "450-527 EDDF"}, Legs(Common.listFP_Main(1)))
         CloseEditor()
     End Sub
 
@@ -407,16 +468,23 @@ Public Class FPEditorTests
             Assert.Equal({"07:30 401 D-AIPA EDDF", "10:00 1 G-BNLA KJFK"}, dep)
             ' The line "Dump to Notepad" writes for the KJFK arrival.
             Dim sItem As String = ad.lbArrivals.Items(0).ToString
-            Dim tDump As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Run(
-                Function() CStr(GetType(Arr_Dep).GetMethod("FormatItem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ad, {sItem})))
-            Dim sw As Stopwatch = Stopwatch.StartNew
-            Do Until tDump.IsCompleted OrElse sw.ElapsedMilliseconds > 20000
-                Windows.Forms.Application.DoEvents()
-                Threading.Thread.Sleep(10)
-            Loop
-            Assert.True(tDump.IsCompleted, "FormatItem did not return")
-            Assert.StartsWith("05:00" & vbTab & "2" & vbTab, tDump.Result)
-            Assert.DoesNotContain(vbTab & vbTab & vbTab & vbTab, tDump.Result)
+            Dim sLine As String = Nothing
+            ' A padding loop that never ends is cut off after 20 s.
+            Dim thTest As Threading.Thread = Threading.Thread.CurrentThread
+            Using evDone As New Threading.ManualResetEvent(False)
+                Dim thWatch As New Threading.Thread(Sub() If Not evDone.WaitOne(20000) Then thTest.Abort())
+                thWatch.Start()
+                Try
+                    sLine = CStr(GetType(Arr_Dep).GetMethod("FormatItem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ad, {sItem}))
+                Catch ex As Exception When (thTest.ThreadState And Threading.ThreadState.AbortRequested) <> 0
+                    Threading.Thread.ResetAbort()
+                End Try
+                evDone.Set()
+                thWatch.Join()
+            End Using
+            Assert.NotNull(sLine)
+            Assert.StartsWith("05:00" & vbTab & "2" & vbTab, sLine)
+            Assert.DoesNotContain(vbTab & vbTab & vbTab & vbTab, sLine)
             ad.lbAirports.SelectedIndex = ad.lbAirports.Items.IndexOf("EHAM")
             Assert.Equal(1, ad.lbArrivals.Items.Count)
             Assert.StartsWith("08:15" & vbTab & "412" & vbTab & "D-AIPB", ad.lbArrivals.Items(0).ToString)

@@ -21,6 +21,8 @@ Public Class FileSetTests
         Common.bStartup = False
         Common.bAbort = False
         Common.bCompileRaw = False
+        ' Warnings only inform (a MsgBox would stop the test); errors are still reported.
+        Common.bSuppressWarnings = True
         Common.listFP_Main.Clear()
         Common.listAC_Main.Clear()
         Common.listAP_Main.Clear()
@@ -191,6 +193,12 @@ Public Class FileSetTests
                 .mnuFile.ShowDropDown()
                 Assert.True(.mnuFile_Save.Enabled)
                 .mnuFile.HideDropDown()
+                With AIFP2.My.MyProject.Forms.Main_Panel
+                    .mnuFile.ShowDropDown()
+                    Assert.True(.mnuFile_Save.Enabled)
+                    .mnuFile.HideDropDown()
+                End With
+                Assert.Equal(SetFile("Flightplans_Test.txt"), Common.sCurrentFPFile)
                 .mnuFile_Save.PerformClick()
                 Assert.Equal(5, File.ReadAllLines(SetFile("Flightplans_Test.txt")).Length)
 
