@@ -516,7 +516,7 @@ Friend Module TrafficFiles
                                     ' ACRefsUsed must be in ascending order for this binary
                                     ' search. The loop runs backwards so RemoveAt does not shift
                                     ' entries that have not been checked yet.
-                                    If ACRefsUsed.BinarySearch(listAC_In(iAC).RefNo) = -1 Then
+                                    If ACRefsUsed.BinarySearch(listAC_In(iAC).RefNo) < 0 Then
                                         listAC_In.RemoveAt(iAC)
                                         bDeletedNotUsedFP = True
                                     End If

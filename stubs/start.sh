@@ -2,8 +2,8 @@
 # Starts the built AIFP2.exe under Mono with the host stand-ins of stubs/: on the first start it
 # copies the simulator installs (FS9, FSX, ProgramData) to Sims/ beside the exe, so runs never
 # change the repository; then it writes the registry values, the FSX.cfg path and the update
-# server (update-server.sh) in AIFP.ini and
-# the C:\ProgramData link for FSX's scenery.cfg, and puts the desktop stand-in first on PATH.
+# server (update-server.sh) in AIFP.ini and the C:\ProgramData link for FSX's scenery.cfg, and
+# puts the desktop stand-in first on PATH.
 set -eu
 repo=$(cd "$(dirname "$0")/.." && pwd -P)
 exe_dir="$repo/src/bin/Debug/net48"

@@ -74,10 +74,8 @@ Public Class SimulatorTests
     Public Sub StartFindsInstallsFromStoredFoldersOrRegistry()
         TestHome.Prepare()
         Dim sSims As String = TestHome.Stubs()
-        Dim sReg As String = Path.Combine(sSims, "registry")
         Dim sIni As String = Path.Combine(TestHome.SP, "AIFP.ini")
-        ' Mono reads this variable when the registry is first used; the test host has not used it.
-        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", sReg)
+        ' The tests' registry (TestHome.RegistryPath) starts empty.
         Try
             ' No registry values: a stored folder that still holds FS9.exe is used; one that does
             ' not hold FSX.exe leaves FSX not found.

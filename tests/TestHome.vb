@@ -11,7 +11,16 @@ Friend Module TestHome
     Friend ReadOnly SP As String = Windows.Forms.Application.StartupPath
     ' CodeBase, not Location: xunit runs a shadow copy of the test assembly.
     Friend ReadOnly Repo As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(TestHome).Assembly.CodeBase).LocalPath), "..", "..", "..", ".."))
+    ' Mono reads MONO_REGISTRY_PATH when the registry is first used, so the tests' own registry
+    ' folder is set as soon as this module is touched.
+    Friend ReadOnly RegistryPath As String = SetRegistryPath()
     Private bReady As Boolean
+
+    Private Function SetRegistryPath() As String
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "aifp-registry-" & Guid.NewGuid.ToString("N"))
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", sDir)
+        Return sDir
+    End Function
 
     Friend Sub Prepare()
         If bReady Then Return
