@@ -2,8 +2,8 @@
 # Starts the built AIFP2.exe under Mono with the host stand-ins of stubs/: on the first start it
 # copies the simulator installs (FS9, FSX, ProgramData) to Sims/ beside the exe, so runs never
 # change the repository; then it writes the registry values, the FSX.cfg path and the update
-# server (update-server.sh) in AIFP.ini and the C:\ProgramData link for FSX's scenery.cfg, and
-# puts the desktop stand-in first on PATH.
+# server (update-server.sh, started beside the program) in AIFP.ini and the C:\ProgramData link
+# for FSX's scenery.cfg, and puts the desktop stand-in first on PATH.
 set -eu
 repo=$(cd "$(dirname "$0")/.." && pwd -P)
 exe_dir="$repo/src/bin/Debug/net48"
@@ -26,4 +26,7 @@ ln -sfn C:/ProgramData/Microsoft/FSX/scenery.cfg 'C:\ProgramData\Microsoft\FSX\s
 # "<exe folder>\AIFP.gif" (or "\airlinelogo.gif") is linked under that name beside the exe folder.
 for f in AIFP.gif airlinelogo.gif; do ln -sfn "net48/$f" "../net48\\$f"; done
 export PATH="$repo/stubs/bin:$PATH" MONO_IOMAP=all
-if [ -z "${DISPLAY:-}" ]; then exec xvfb-run -a mono AIFP2.exe; else exec mono AIFP2.exe; fi
+# The update server stand-in runs while the program does (one already on the port is kept).
+sh "$repo/stubs/update-server.sh" >/dev/null 2>&1 & server=$!
+if [ -z "${DISPLAY:-}" ]; then xvfb-run -a mono AIFP2.exe || :; else mono AIFP2.exe || :; fi
+kill "$server" 2>/dev/null || :
