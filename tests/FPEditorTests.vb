@@ -17,10 +17,6 @@ Public Class FPEditorTests
     Private Shared Sub Start()
         TestHome.Prepare()
         TestHome.Stubs()
-        ' libgdiplus opens the header logo "<exe folder>\AIFP.gif" by its literal name.
-        For Each sGif As String In {"AIFP.gif", "airlinelogo.gif"}
-            Process.Start("ln", "-sfn """ & Path.Combine(TestHome.SP, sGif) & """ """ & TestHome.SP & "\" & sGif & """").WaitForExit()
-        Next
         If FPEditor.frmFPEditor IsNot Nothing Then FPEditor.frmFPEditor.Dispose()
         FPEditor.frmFPEditor = Nothing
         Common.sBaseFolder_FS9 = Common.sPath_FS9

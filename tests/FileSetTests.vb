@@ -12,10 +12,6 @@ Public Class FileSetTests
     Private Sub Start(ByVal fFSVer As Integer)
         TestHome.Prepare()
         TestHome.Stubs()
-        ' libgdiplus opens the header logo "<exe folder>\AIFP.gif" by its literal name.
-        For Each sGif As String In {"AIFP.gif", "airlinelogo.gif"}
-            Process.Start("ln", "-sfn """ & Path.Combine(TestHome.SP, sGif) & """ """ & TestHome.SP & "\" & sGif & """").WaitForExit()
-        Next
         Common.sBaseFolder_FS9 = Common.sPath_FS9
         Common.sBaseFolder_FSX = Common.sPath_FSX
         Common.bStartup = False
@@ -23,6 +19,11 @@ Public Class FileSetTests
         Common.bCompileRaw = False
         ' Warnings only inform (a MsgBox would stop the test); errors are still reported.
         Common.bSuppressWarnings = True
+        ' Times in UTC and ICAO codes, as the files hold them.
+        Common.bUseLocalTime = False
+        Common.bUseSummerTime = False
+        Common.bUseIATA = False
+        Common.nTimeZoneOffset = 0
         Common.listFP_Main.Clear()
         Common.listAC_Main.Clear()
         Common.listAP_Main.Clear()

@@ -32,6 +32,10 @@ Friend Module TestHome
         Next
         File.Copy(Path.Combine(SP, "AirportList_Base.dat"), Path.Combine(SP, "AirportList.dat"), True)
         File.Copy(Path.Combine(SP, "Timezone_Base.dat"), Path.Combine(SP, "Timezone.dat"), True)
+        ' libgdiplus opens the header logo "<exe folder>\AIFP.gif" by its literal name.
+        For Each sGif As String In {"AIFP.gif", "airlinelogo.gif"}
+            Process.Start("ln", "-sfn """ & Path.Combine(SP, sGif) & """ """ & SP & "\" & sGif & """").WaitForExit()
+        Next
         listAirport.GetAirportList()
         listAirport.MakeAirportIndicesLists()
         Common.listUTCOffsets.Clear()

@@ -95,6 +95,7 @@ Public Class TimeTests
         Assert.Equal(540, Time_and_TimeZones.AdjustForTimeZone_Time(600, True, -300, -240))
         Assert.Equal("16:00", Time_and_TimeZones.FormatTime(900, 0, -300, -240, 1440, False, 0, 0))
         Assert.Equal(-2500, Time_and_TimeZones.AdjustForTimeZone_Time(-2500, True, 0, 0))
+        Reset()
     End Sub
 
     <Fact>

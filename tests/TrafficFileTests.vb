@@ -17,10 +17,6 @@ Public Class TrafficFileTests
     Private Sub Start(ByVal fFSVer As Integer)
         TestHome.Prepare()
         sSims = TestHome.Stubs()
-        ' libgdiplus opens the header logo "<exe folder>\AIFP.gif" by its literal name.
-        For Each sGif As String In {"AIFP.gif", "airlinelogo.gif"}
-            Process.Start("ln", "-sfn """ & Path.Combine(TestHome.SP, sGif) & """ """ & TestHome.SP & "\" & sGif & """").WaitForExit()
-        Next
         Common.sBaseFolder_FS9 = Common.sPath_FS9
         Common.sBaseFolder_FSX = Common.sPath_FSX
         Common.bStartup = False
@@ -345,6 +341,7 @@ Public Class TrafficFileTests
         Private ReadOnly tmr As New Windows.Forms.Timer With {.Interval = 50}
         Private ReadOnly listDone As New HashSet(Of Windows.Forms.Form)
         Private exStep As Exception
+        Private ReadOnly tEnd As DateTime = DateTime.Now.AddMinutes(2)
 
         Friend Sub New()
             AddHandler tmr.Tick, AddressOf Tick
@@ -352,6 +349,14 @@ Public Class TrafficFileTests
         End Sub
 
         Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
+            ' A window no step answers would hold the test: after two minutes every window is closed.
+            If DateTime.Now > tEnd Then
+                If exStep Is Nothing Then exStep = New TimeoutException("Windows left open: " & String.Join(", ", Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Select(Function(f) f.Text)))
+                For Each frm As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList
+                    If frm.Modal OrElse frm.GetType.Name = "MessageBoxForm" Then frm.Close()
+                Next
+                Return
+            End If
             For Each frm As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList
                 If listDone.Contains(frm) OrElse Not frm.Visible Then Continue For
                 If frm.GetType.Name = "MessageBoxForm" Then
@@ -421,11 +426,8 @@ Public Class TrafficFileTests
         End Sub
 
         Private Sub Collect(ByVal frm As CollectAircraft)
-            If AircraftFolders IsNot Nothing AndAlso Not frm.rbSelect.Checked Then
-                listDone.Remove(frm)
-                frm.rbSelect.Checked = True
-                Return
-            End If
+            ' Select opens "Select Aircraft Folders" and fills the list from the folders picked there.
+            If AircraftFolders IsNot Nothing Then frm.rbSelect.Checked = True
             Pool = frm.lbAC.Items.Cast(Of Object).Select(Function(o) o.ToString).ToList()
             If PickTitle IsNot Nothing Then
                 frm.lbAC.SelectedIndex = frm.lbAC.Items.IndexOf(PickTitle)
