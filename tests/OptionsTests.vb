@@ -211,6 +211,10 @@ Public Class OptionsTests
     <Fact>
     Public Sub ReportPrintsItsLinesOnPages()
         Dim listMsg As List(Of String) = Enumerable.Range(1, 150).Select(Function(n) "Line " & n).ToList
+        ' Reports that earlier tests left open are closed first.
+        For Each frm As Report In Windows.Forms.Application.OpenForms.OfType(Of Report).ToList
+            frm.Close()
+        Next
         Common.OutputListMsg(listMsg, "Observations:", "Test Report", Nothing, Nothing, "")
         WaitFor(Function() Windows.Forms.Application.OpenForms.OfType(Of Report).Any, "the report")
         Dim rep As Report = Windows.Forms.Application.OpenForms.OfType(Of Report).Single
