@@ -297,13 +297,13 @@ Public Class TrafficFileTests
             main.mnuFile_Traffic_Restore, main.mnuFile_Traffic_MissingACs, main.mnuFile_Traffic_UnusedACs, main.mnuFile_Traffic_WhereACUsed,
             main.mnuFile_Traffic_IsACUsed, main.mnuFile_CheckVisit}
         Common.listAC_Main.Add(New AIFP2.listAC.ACListItem With {.RefNo = 1, .Title = "AI A320 Lufthansa", .Cruise = 447})
-        FPEditor.Open(-1)
-        Dim fpe As FPEditor = FPEditor.frmFPEditor
-        Try
-            Dim listFPE As Windows.Forms.ToolStripMenuItem() = {fpe.mnuFile_Traffic_Convert, fpe.mnuFile_Traffic_Validate, fpe.mnuFile_Traffic_FindFS9,
-                fpe.mnuFile_Traffic_Restore, fpe.mnuFile_Traffic_MissingACs, fpe.mnuFile_Traffic_UnusedACs, fpe.mnuFile_Traffic_WhereACUsed,
-                fpe.mnuFile_Traffic_IsACUsed, fpe.mnuFile_CheckVisit, fpe.mnuAC_FindACInTraffic}
-            Using ui As New Ui()
+        Using ui As New Ui()
+            FPEditor.Open(-1)
+            Dim fpe As FPEditor = FPEditor.frmFPEditor
+            Try
+                Dim listFPE As Windows.Forms.ToolStripMenuItem() = {fpe.mnuFile_Traffic_Convert, fpe.mnuFile_Traffic_Validate, fpe.mnuFile_Traffic_FindFS9,
+                    fpe.mnuFile_Traffic_Restore, fpe.mnuFile_Traffic_MissingACs, fpe.mnuFile_Traffic_UnusedACs, fpe.mnuFile_Traffic_WhereACUsed,
+                    fpe.mnuFile_Traffic_IsACUsed, fpe.mnuFile_CheckVisit, fpe.mnuAC_FindACInTraffic}
                 fpe.cbAC.SelectedIndex = 0
                 For Each mnu As Windows.Forms.ToolStripMenuItem In listMain.Concat(listFPE)
                     main.tbCheckVisit.Text = "EGLL"
@@ -313,11 +313,16 @@ Public Class TrafficFileTests
                     Assert.Contains("No traffic files found/selected", ui.Boxes)
                 Next
                 Assert.Equal(listTitles.Concat(listTitles).Concat({"Scan for Selected Aircraft"}).ToArray(), ui.Trees.ToArray())
-            End Using
-        Finally
-            fpe.Close()
-            FPEditor.frmFPEditor = Nothing
-        End Try
+            Finally
+                ' Nothing was edited: the editor closes without the unsaved-changes question.
+                Common.bFPListChanged = False
+                Common.bACListChanged = False
+                Common.bLGListChanged = False
+                fpe.Close()
+                fpe.Dispose()
+                FPEditor.frmFPEditor = Nothing
+            End Try
+        End Using
     End Sub
 
     ''' <summary>
