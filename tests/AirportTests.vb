@@ -57,6 +57,12 @@ Friend Class UiDriver
     Friend Sub New(Optional ByVal answer As Func(Of String, Windows.Forms.DialogResult) = Nothing, Optional ByVal stepForm As Action(Of Windows.Forms.Form) = Nothing)
         fAnswer = answer
         fStep = stepForm
+        ' Mono's WindowsFormsSynchronizationContext posts all callbacks (WebClient's among them) to one
+        ' control, made on the first thread that made a control; xunit may run a later test on another
+        ' thread, whose DoEvents never reaches it. The control is made again on this test's thread.
+        Dim ctlPosts As New Windows.Forms.Control
+        ctlPosts.CreateControl()
+        GetType(Windows.Forms.WindowsFormsSynchronizationContext).GetField("invoke_control", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, ctlPosts)
         AddHandler tmr.Tick, AddressOf Tick
         tmr.Start()
     End Sub
