@@ -32,6 +32,11 @@ Friend Module UiSteps
         GetType(Windows.Forms.Control).GetMethod(sOn, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {e})
     End Sub
 
+    ''' <summary>The text of a message box (Mono's MessageBoxForm keeps it in a private field).</summary>
+    Friend Function BoxText(ByVal frm As Windows.Forms.Form) As String
+        Return CStr(frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm))
+    End Function
+
     ''' <summary>Calls a private member of a form (the code below a file dialog).</summary>
     Friend Function CallPrivate(ByVal o As Object, ByVal sName As String, ParamArray args() As Object) As Object
         Return o.GetType.GetMethod(sName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(o, args)
@@ -70,7 +75,7 @@ Friend Class UiDriver
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
         For Each frm As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList
             If frm.GetType.Name = "MessageBoxForm" Then
-                Dim sText As String = CStr(frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm))
+                Dim sText As String = BoxText(frm)
                 Texts.Add(sText)
                 Dim result As Windows.Forms.DialogResult = If(fAnswer Is Nothing, Windows.Forms.DialogResult.None, fAnswer(sText))
                 If result = Windows.Forms.DialogResult.None Then frm.Close() Else frm.DialogResult = result

@@ -70,7 +70,7 @@ Public Class FPEditorTests
             AddHandler tmrBox.Tick, Sub()
                                         For Each frm As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList
                                             If frm.GetType.Name = "MessageBoxForm" Then
-                                                Dim s As String = CStr(frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm))
+                                                Dim s As String = BoxText(frm)
                                                 listText.Add(s)
                                                 Dim r As Windows.Forms.DialogResult = If(answer Is Nothing, Windows.Forms.DialogResult.None, answer(s))
                                                 If r = Windows.Forms.DialogResult.None Then

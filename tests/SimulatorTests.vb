@@ -58,7 +58,7 @@ Public Class SimulatorTests
             AddHandler tmr.Tick, Sub()
                                      For Each frm As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList
                                          If frm.GetType.Name = "MessageBoxForm" Then
-                                             listText.Add(CStr(frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)))
+                                             listText.Add(BoxText(frm))
                                              frm.Close()
                                          End If
                                      Next

@@ -366,7 +366,7 @@ Public Class TrafficFileTests
                 If listDone.Contains(frm) OrElse Not frm.Visible Then Continue For
                 If frm.GetType.Name = "MessageBoxForm" Then
                     listDone.Add(frm)
-                    Boxes.Add(CStr(frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)))
+                    Boxes.Add(BoxText(frm))
                     frm.Close()
                 ElseIf TypeOf frm Is MessageBox_NonModal Then
                     listDone.Add(frm)
