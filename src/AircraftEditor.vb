@@ -610,7 +610,7 @@ Public Class AircraftEditor
 				 AircraftCfg.SaveAircraftCfgItem(listAircraftCfg, "[reference speeds]", "cruise_speed", tbCruiseSpeed.Text) Then
 					' The final arguments are the flags captured in GetAircraftData when this data
 					' was displayed.
-					If AircraftCfg.SaveAIDataItem(listAircraftCfg, sTitle, "atc_heavy", Val(chkHeavy.Checked).ToString, bHeavy) AndAlso _
+					If AircraftCfg.SaveAIDataItem(listAircraftCfg, sTitle, "atc_heavy", IIf(chkHeavy.Checked, "1", "0").ToString, bHeavy) AndAlso _
 					  AircraftCfg.SaveAIDataItem(listAircraftCfg, sTitle, "atc_airline", tbAirline.Text, bAirline) AndAlso _
 					  AircraftCfg.SaveAIDataItem(listAircraftCfg, sTitle, "atc_parking_types", tbParkingTypes.Text, bParkingTypes) AndAlso _
 					  AircraftCfg.SaveAIDataItem(listAircraftCfg, sTitle, "atc_parking_codes", tbParkingCodes.Text, bParkingCodes) AndAlso _

@@ -820,6 +820,7 @@ Public Class AirportEditor
 
             bFileChanged = True
             If fThisIATAChanged Then
+                fThisIATAChanged = False ' set by Apply for this airport only
                 Dim tempIndex As Integer
                 bIATAChanged = True
                 s = sICAO & "," & sNewIATA
@@ -837,9 +838,9 @@ Public Class AirportEditor
                     Else
                         listICAO_IATA.RemoveAt(tempIndex)
                     End If
-                Else
+                ElseIf sNewIATA <> "" Then
                     ' Inserting at the search position keeps listICAO_IATA sorted, which later
-                    ' BinarySearch calls depend on.
+                    ' BinarySearch calls depend on. An empty code is not stored.
                     listICAO_IATA.Insert(tempIndex, s)
                 End If
             End If

@@ -106,16 +106,18 @@ Public Class Arr_Dep
     ''' day.
     ''' </summary>
     Dim listLegs As New List(Of ADListItem)    'holds all legs that arrive/depart airport selected
+    Dim rbArr_Day, rbDep_Day As RadioButton    'the checked day of each list, Nothing for all days
 
     Private Sub SelectDOW(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
     rbArr_Mon.Click, rbArr_Tue.Click, rbArr_Wed.Click, rbArr_Thu.Click, _
     rbArr_Fri.Click, rbArr_Sat.Click, rbArr_Sun.Click, _
     rbDep_Mon.Click, rbDep_Tue.Click, rbDep_Wed.Click, rbDep_Thu.Click, _
      rbDep_Fri.Click, rbDep_Sat.Click, rbDep_Sun.Click
-        ' AutoCheck is off, so this handler does the toggling. The old state must be read before
-        ' the group is cleared. Clicking the checked day unchecks it, which means all days;
-        ' clicking another day checks only that one.
-        Dim fState As Boolean = DirectCast(sender, RadioButton).Checked
+        ' AutoCheck is off, so this handler does the toggling. The old state is the day kept in
+        ' rbArr_Day/rbDep_Day, as Mono's RadioButton checks itself on click even with AutoCheck
+        ' off. Clicking the checked day unchecks it, which means all days; clicking another day
+        ' checks only that one.
+        Dim fState As Boolean = sender Is rbArr_Day OrElse sender Is rbDep_Day
 
 
         If sender Is Me.rbArr_Sun Or sender Is Me.rbArr_Mon Or sender Is Me.rbArr_Tue Or _
@@ -129,6 +131,7 @@ Public Class Arr_Dep
             Me.rbArr_Thu.Checked = False
             Me.rbArr_Fri.Checked = False
             Me.rbArr_Sat.Checked = False
+            rbArr_Day = If(fState, Nothing, DirectCast(sender, RadioButton))
         Else
             Me.rbDep_Sun.Checked = False
             Me.rbDep_Mon.Checked = False
@@ -137,6 +140,7 @@ Public Class Arr_Dep
             Me.rbDep_Thu.Checked = False
             Me.rbDep_Fri.Checked = False
             Me.rbDep_Sat.Checked = False
+            rbDep_Day = If(fState, Nothing, DirectCast(sender, RadioButton))
         End If
 
         DirectCast(sender, RadioButton).Checked = Not fState
@@ -224,9 +228,10 @@ Public Class Arr_Dep
                             .Reg = strReg
                             .Repeat = fp.Repeat
 
-                            ' The days of week come from the plan's own DepTime and Repeat. Each
-                            ' day the leg flies records this plan's index in FPIndex.
-                            LegDOWFromTimeValue(curLeg.DepTime, fp.Repeat, .DOW)
+                            ' The days of week come from the plan's own DepTime and Repeat; a plan
+                            ' repeating within a day flies every day. Each day the leg flies
+                            ' records this plan's index in FPIndex.
+                            LegDOWFromTimeValue(curLeg.DepTime, Math.Max(fp.Repeat, 1440), .DOW)
                             For intDay = 0 To 6
                                 If .DOW(intDay) Then .FPIndex(intDay) = intAIndex
                             Next

@@ -934,10 +934,10 @@ Begin:
         If FolderExists(sFolder, False) Then
             For Each sFile As String In My.Computer.FileSystem.GetFiles( _
                sFolder, _
-                Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "traffic*.bgl")
+                Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.bgl")
                 ' GetFiles returns full paths, so sNewFileName must also be a full path for the
-                ' file being written to be excluded.
-                If Not sFile.Equals(sNewFileName, StringComparison.OrdinalIgnoreCase) AndAlso IsOldFiles(sFile, sAirline) Then
+                ' file being written to be excluded. Names starting "traffic" in any case count.
+                If GetLastPathElement(sFile).StartsWith("traffic", StringComparison.OrdinalIgnoreCase) AndAlso Not sFile.Equals(sNewFileName, StringComparison.OrdinalIgnoreCase) AndAlso IsOldFiles(sFile, sAirline) Then
                     ' Adding 1 to iCutLength removes the folder and its trailing backslash,
                     ' leaving only the file name.
                     listFiles.Add(sFile.Substring(iCutLength + 1) & _
@@ -957,8 +957,8 @@ Begin:
         If FolderExists(sFolder2, False) AndAlso Not sFolder.StartsWith(sFolder2, StringComparison.OrdinalIgnoreCase) Then
             For Each sFile As String In My.Computer.FileSystem.GetFiles( _
                sFolder2, _
-                Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "traffic*.bgl")
-                If Not sFile.Equals(sNewFileName, StringComparison.OrdinalIgnoreCase) AndAlso IsOldFiles(sFile, sAirline) Then
+                Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.bgl")
+                If GetLastPathElement(sFile).StartsWith("traffic", StringComparison.OrdinalIgnoreCase) AndAlso Not sFile.Equals(sNewFileName, StringComparison.OrdinalIgnoreCase) AndAlso IsOldFiles(sFile, sAirline) Then
                     listFiles.Add(sFile.Substring(iCutLength + 1) & _
                         " (" & sFolder2 & ")")
                 End If

@@ -185,6 +185,7 @@ Module Compiler
         Dim nPos, nLen, nID, nOffset, iTableData As Integer
         Dim sResult As String
         Dim fi As FileInfo
+        Dim nACsBefore As Integer = listAC.Count ' in merge mode listAC already holds aircraft
 
         Dim bDefaultDates() As Byte = {1, 0, &H56, &H9D, &H98, 0, &HAA, &H62, _
             &H67, &HFF, &HFF, &HFF, &HFF, &HFF, 0, 0, 0, 0}
@@ -266,7 +267,7 @@ Module Compiler
                 ' back as 250.
                 If bCompiledAIFP_Normal Then
                     Dim i As Integer
-                    For i = 0 To listAC.Count - 1
+                    For i = nACsBefore To listAC.Count - 1
                         listAC(i).Cruise += listAC(i).Cruise
                     Next i
                 End If

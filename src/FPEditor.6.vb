@@ -344,7 +344,7 @@ Partial Public Class FPEditor
         'Deletes aircraft currently shown in Aircraft Combobox
 
         Dim nRefNo As Integer = GetACListItem_Selected.RefNo
-        If nRefNo = -1 Then
+        If nRefNo <= 0 Then ' no selection gives a new item, RefNo 0
             MsgBox("No aircraft is currently selected")
         Else
             If MsgBox("Please confirm AC#" & _

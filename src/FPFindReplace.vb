@@ -333,11 +333,10 @@ Public Class FPFindReplace
                                 Leg.Dest_IATA = listAirport.GetAirportIATA_ICAO(Leg.Dest_ICAO)
                             End If
                         Next FieldIndex
+                        ListFP.PutFPItemInList(Common.listFP_Main, FPListItem, index, 0, True, True)
                     ElseIf Not FPListItem.Valid Then
                         sErrMsgList.Add("No replacement made")
                     End If
-
-                    ListFP.PutFPItemInList(Common.listFP_Main, FPListItem, index, 0, True, True)
                 ElseIf sender Is btnFind Or sender Is btnFindNext Then
                     Exit For
                 End If

@@ -143,7 +143,8 @@ store:
         Dim sLine, sFPText As String
 
         sFPText = ""
-        ar = Split(sText, vbCrLf)
+        ' Lines end in CRLF, or in LF where a typed Enter gives LF (Mono's TextBox).
+        ar = Split(sText.Replace(vbCrLf, vbLf), vbLf)
         For Each sLine In ar
 
             'strip line number, if any

@@ -285,7 +285,7 @@ Module ListFP
       For i = 0 To listFP_Main.Count - 1
         listFP_Main.Item(i) = ChangeDayCode(listFP_Main.Item(i), nDay)
       Next i
-      FPEditor.FPListChanged(-1, True, -2)
+      FPEditor.FPListChanged(1, True, -2)
     End If
   End Sub
 
@@ -332,7 +332,7 @@ Module ListFP
         If bAbort Then Exit For
       End If
     Next i
-    FPEditor.FPListChanged(-1, True, -2)
+    FPEditor.FPListChanged(1, True, -2)
     CloseProgressBar_1()
   End Sub
 
@@ -395,7 +395,7 @@ Module ListFP
         If bAbort Then Exit For
       End If
     Next i
-    FPEditor.FPListChanged(-1, True, -2)
+    FPEditor.FPListChanged(1, True, -2)
     CloseProgressBar_1()
     Return listFailIndex
   End Function
@@ -438,6 +438,8 @@ Module ListFP
             nAdjust = nMin_Adjust
           End If
           leg.ArrTime = CInt((leg.ArrTime + nAdjust + fp.Repeat) Mod fp.Repeat)
+          ' The file's arrival is DepTime + Duration, so Duration follows the moved times.
+          leg.Duration = (leg.ArrTime + fp.Repeat - leg.DepTime) Mod fp.Repeat
           fp.Legs.Item(j) = leg
         Next j
       End If
@@ -446,7 +448,7 @@ Module ListFP
       If bAbort Then Exit For
     Next i
     CloseProgressBar_1()
-    FPEditor.FPListChanged(-1, True, -2)
+    FPEditor.FPListChanged(1, True, -2)
   End Sub
 
 

@@ -130,6 +130,7 @@ Partial Class Main_Panel
         ' The loop keeps prompting after each pass and only ends on blank input or when no match
         ' is found.
         Do
+            listACs.Clear() : listAC_Candidates.Clear() ' each pass starts from empty lists
             'Prompt for the user to enter the registration numbers of the aircraft for which we are replacing a repaint
             sRegNo_SingleLivery = Split(InputBox("Enter registration number(s) used in the flight plans of the aircraft you wish to replace.  (If more than one, use "","" as a separator.)", , ""), ",")
             ' Only the first entry is tested, so input such as ",N123" also ends the sub.

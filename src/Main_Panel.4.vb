@@ -731,11 +731,12 @@ Partial Friend Class Main_Panel
                     If strLine.TrimStart(Nothing).StartsWith("[Area.", StringComparison.OrdinalIgnoreCase) Then
                         iAreaIndex = iLinesIndex
                         iHighAreaNo = Math.Max(iHighAreaNo, MakeInt(strLine.Substring(6), ""))
-                    ElseIf strLine.TrimStart(Nothing).StartsWith("Local", StringComparison.OrdinalIgnoreCase) Then
+                    ElseIf strLine.TrimStart(Nothing).StartsWith("Local", StringComparison.OrdinalIgnoreCase) OrElse
+                        strLine.TrimStart(Nothing).StartsWith("Remote", StringComparison.OrdinalIgnoreCase) Then
                         strText = GetStringValue(strLine, False)
-                        ' Matching is by prefix, case-insensitive, against both the stored
-                        ' relative path and that path rooted at the simulator folder. One sLocal
-                        ' can therefore match several areas under the same folder.
+                        ' Matching is by prefix, case-insensitive, against the stored Remote path,
+                        ' the stored relative path and that path rooted at the simulator folder.
+                        ' One sLocal can therefore match several areas under the same folder.
                         If strText.StartsWith(sLocal, StringComparison.OrdinalIgnoreCase) OrElse
                             (sBasePath & "\" & strText).StartsWith(sLocal, StringComparison.OrdinalIgnoreCase) Then
 

@@ -678,8 +678,8 @@ Public Class MissingACs
             'named for the archive less the ".zip"
             sPath = Item.ArchiveName
             ' A bare file name is taken as relative to the Repaints folder. Paths stored by
-            ' AssignRepaint contain a drive or backslash and are used as they are.
-            If sPath.IndexOf(":") < 0 And sPath.IndexOf("\") < 0 Then
+            ' AssignRepaint contain a drive or backslash, or are rooted, and are used as they are.
+            If sPath.IndexOf(":") < 0 And sPath.IndexOf("\") < 0 And Not IO.Path.IsPathRooted(sPath) Then
                 sPath = sFolder_Repaints & "\" & sPath
             End If
             If FileExists(sPath, bMsg) Then
@@ -708,11 +708,13 @@ Public Class MissingACs
                     Next
                     'Copy all texture folders to the root of the Unzip folder
                     Dim sFolderSource As String
-                    ' Texture folders found at any depth are copied to the root, where
-                    ' SaveRepaintData copies them from. Folders already at the root are skipped.
-                    For Each sFolderSource In My.Computer.FileSystem.GetDirectories(sFolderUnzip, FileIO.SearchOption.SearchAllSubDirectories, "Texture*")
+                    ' Texture folders found at any depth, whatever the case of their names, are
+                    ' copied to the root, where SaveRepaintData copies them from. Folders already at
+                    ' the root are skipped.
+                    For Each sFolderSource In My.Computer.FileSystem.GetDirectories(sFolderUnzip, FileIO.SearchOption.SearchAllSubDirectories)
                         sTemp = sFolderUnzip & "\" & GetLastPathElement(sFolderSource)
-                        If Not sFolderSource.Equals(sTemp, StringComparison.OrdinalIgnoreCase) Then CopyFolder(sFolderSource, sTemp, False)
+                        If GetLastPathElement(sFolderSource).StartsWith("texture", StringComparison.OrdinalIgnoreCase) AndAlso
+                            Not sFolderSource.Equals(sTemp, StringComparison.OrdinalIgnoreCase) Then CopyFolder(sFolderSource, sTemp, False)
                     Next
                     'Now locate [fltsim.x] data
                     sFile = ""
@@ -940,7 +942,7 @@ Public Class MissingACs
         ' is removed, so no half-saved repaint is left.
         If SaveRepaintData Then
             'Copy the texture folders to the repaint folder
-            CopyFolders(sFolder_Texture, sFolder_Repaint, "", True, True)
+            CopyFolders(sFolder_Texture, sFolder_Repaint, "texture*", False, True)
         Else
             'Delete the repaint folder created above
             DeleteFolder(sFolder_Repaint, False)

@@ -336,7 +336,7 @@ Module listAirport
 
         Dim sAirportItem(), sIndex, sICAO As String
         Dim listTemp As New List(Of String)
-        listICAOIndex.Clear() : listIATAIndex.Clear()
+        listICAOIndex.Clear() : listIATAIndex.Clear() : listAirports_Temp.Clear()
         ' Add some separating commas for the binary search...
         For nIndex As Integer = 0 To listAirportList.Count - 1
             sIndex = nIndex.ToString
@@ -398,7 +398,7 @@ Module listAirport
                     listTemp(n) = fLine
             Next
         Else ' not found in list, insert in list
-            listAirports_Temp.Insert(n * -1 - 1, ap.ICAO & " ")
+            listAirports_Temp.Insert(n * -1 - 1, ap.ICAO)
             listTemp.Add(fLine)
         End If
         ' ... and rewrite the airport_Temp file

@@ -134,8 +134,8 @@ Public Class Report
         nHeight = font_PrintPage.GetHeight(e.Graphics)
         ' For example, a page height of 1100 and a line height of 14 give (1100-80)/14, which
         ' rounds to 73 rows. Text starts at row 2, and page 1 gives two more rows to the report
-        ' title.
-        nRows = (e.PageBounds.Height - nTop - 40) / nHeight
+        ' title. The height is taken in the units the page is drawn in (points under Mono).
+        nRows = (e.Graphics.VisibleClipBounds.Height - nTop - 40) / nHeight
 
         nLine = 2
 

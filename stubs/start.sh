@@ -3,7 +3,7 @@
 # copies the simulator installs (FS9, FSX, ProgramData) to Sims/ beside the exe, so runs never
 # change the repository; then it writes the registry values, the FSX.cfg path and the update
 # server (update-server.sh, started beside the program) in AIFP.ini and the C:\ProgramData link
-# for FSX's scenery.cfg, and puts the desktop stand-in first on PATH.
+# for FSX's scenery.cfg.
 set -eu
 repo=$(cd "$(dirname "$0")/.." && pwd -P)
 exe_dir="$repo/src/bin/Debug/net48"
@@ -25,7 +25,7 @@ ln -sfn C:/ProgramData/Microsoft/FSX/scenery.cfg 'C:\ProgramData\Microsoft\FSX\s
 # libgdiplus opens image files by their literal name (no MONO_IOMAP): the header logo
 # "<exe folder>\AIFP.gif" (or "\airlinelogo.gif") is linked under that name beside the exe folder.
 for f in AIFP.gif airlinelogo.gif; do ln -sfn "net48/$f" "../net48\\$f"; done
-export PATH="$repo/stubs/bin:$PATH" MONO_IOMAP=all
+export MONO_IOMAP=all
 # The update server stand-in runs while the program does (one already on the port is kept).
 sh "$repo/stubs/update-server.sh" >/dev/null 2>&1 & server=$!
 if [ -z "${DISPLAY:-}" ]; then xvfb-run -a mono AIFP2.exe || :; else mono AIFP2.exe || :; fi
