@@ -308,8 +308,9 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 20: "Selected FP to Text Editor" and "Replace" put the edited plan in place of plan 4;
-    ''' a plan with a warning is stored only when the user says to save anyway.
+    ''' Job 20: "Selected FP to Text Editor" and "Replace" put the edited plan in place of plan 4,
+    ''' typed on one line or several; a plan with a warning is stored only when the user says to save
+    ''' anyway.
     ''' </summary>
     <Fact>
     Public Sub TextEditorReplacesThePlan()
@@ -331,15 +332,16 @@ Public Class FPEditorTests
         Assert.Contains("Leg 02: Departure scheduled before or very close to arrival time of previous leg", listText(0))
         Assert.Equal({"720-1020 ORBS", "1140-1430 EDDF"}, Legs(Common.listFP_Main(3)))
 
+        ' Typed as three lines: Enter gives LF in Mono's TextBox, CRLF on Windows.
         listText = Answering(Sub() f.OpenFPTextEditor(), Function(s) Windows.Forms.DialogResult.Yes,
             Sub(frm)
                 Dim te As FPTextEditor = TryCast(frm, FPTextEditor)
                 If te Is Nothing Then Return
-                te.tbEdit.Text = sNew
+                te.tbEdit.Text = sNew.Replace(",12:00", vbLf & "12:00").Replace(",13:00", vbLf & "13:00")
                 te.btnReplace.PerformClick()
                 te.Close()
             End Sub)
-        Assert.Single(listText)
+        Assert.Contains("Leg 02: Departure scheduled before", Assert.Single(listText))
         Assert.Equal(4, Common.listFP_Main.Count)
         Assert.Equal({"720-1020 ORBS", "780-1080 EDDF"}, Legs(Common.listFP_Main(3)))
         CloseEditor()
@@ -347,7 +349,7 @@ Public Class FPEditorTests
 
     ''' <summary>
     ''' Job 21: Find/Replace "Altitude = 330" by 310 in the selected plans changes every matching leg
-    ''' and only those; "All" selects the plans that match.
+    ''' and only those; "All" selects the plans that match; a replacement that fails is not stored.
     ''' </summary>
     <Fact>
     Public Sub FindReplaceChangesMatchedFieldInSelectedPlans()
@@ -370,10 +372,18 @@ Public Class FPEditorTests
             fr.tbReplace.Text = "310"
             Dim listText As List(Of String) = Answering(Sub() fr.btnReplace.PerformClick())
             Assert.Equal({"Please confirm all flight plan Altitude fields containing ""330"" are to be replaced with ""310"". (The changes cannot be undone.)"}, listText)
+            ' A replacement that fails validation is reported and not made.
+            f.lbFP.ClearSelected()
+            f.lbFP.SetSelected(0, True)
+            fr.cbField.SelectedIndex = 0
+            fr.tbFind.Text = "AC#1"
+            fr.tbReplace.Text = "AC#9"
+            Assert.Contains("No replacement made", Assert.Single(Answering(Sub() fr.btnReplace.PerformClick())))
         Finally
             fr.Close()
         End Try
         Assert.Equal({350, 370}, Plan("G-BNLA").Legs.Select(Function(l) l.Alt).ToArray)
+        Assert.Equal(1, Plan("G-BNLA").ACRefNo)
         Assert.Equal({310, 310}, Plan("D-AIPA").Legs.Select(Function(l) l.Alt).ToArray)
         Assert.True(Plan("D-AIPB").Legs.All(Function(l) l.Alt = 330))
         Assert.Equal({310, 310}, Plan("D-AIPC").Legs.Select(Function(l) l.Alt).ToArray)
@@ -448,7 +458,7 @@ Public Class FPEditorTests
     ''' <summary>
     ''' Job 25: the editor's "Time Table" lists each leg arriving at and departing from the chosen
     ''' airport, with its flight number and registration; the dump layout pads the airport name with
-    ''' tabs (three at most).
+    ''' tabs (three at most). A day button filters the lists by day.
     ''' </summary>
     <Fact>
     Public Sub TimetableListsArrivalsAndDeparturesOfAirport()
@@ -484,6 +494,15 @@ Public Class FPEditorTests
             ad.lbAirports.SelectedIndex = ad.lbAirports.Items.IndexOf("EHAM")
             Assert.Equal(1, ad.lbArrivals.Items.Count)
             Assert.StartsWith("08:15" & vbTab & "412" & vbTab & "D-AIPB", ad.lbArrivals.Items(0).ToString)
+            ' A day button lists that day's legs only (EHAM: Wednesday); a plan repeating within a
+            ' day flies every day.
+            ad.rbArr_Mon.PerformClick()
+            Assert.Empty(ad.lbArrivals.Items)
+            ad.rbArr_Wed.PerformClick()
+            Assert.Equal(1, ad.lbArrivals.Items.Count)
+            Plan("D-AIPA").Repeat = 720
+            ad.lbAirports.SelectedIndex = ad.lbAirports.Items.IndexOf("EGLL")
+            Assert.Equal(3, ad.lbArrivals.Items.Count)
         Finally
             ad.Close()
         End Try
@@ -528,6 +547,7 @@ Public Class FPEditorTests
         Dim listText As List(Of String) = Answering(Sub() ListFP.AdjustETAforCruiseSpeed(New List(Of Integer) From {1}), Function(s) Windows.Forms.DialogResult.No)
         Assert.Single(listText)
         Assert.Equal({"360-437 EGLL", "450-527 EDDF"}, Legs(Plan("D-AIPA")))
+        Assert.True(Common.bFPListChanged)
         Assert.Equal({77, 77}, Plan("D-AIPA").Legs.Select(Function(l) l.Duration).ToArray)
         Assert.Equal({"600-1050 KJFK", "1320-300 EGLL"}, Legs(Plan("G-BNLA")))
 
@@ -549,6 +569,7 @@ Public Class FPEditorTests
         Dim listFail As List(Of Integer) = Nothing
         Answering(Sub() listFail = ListFP.AdjustETDsForSitTime(Nothing), Function(s) Windows.Forms.DialogResult.No)
         Assert.Empty(listFail)
+        Assert.True(Common.bFPListChanged)
         Assert.Equal({"360-440 EGLL", "460-537 EDDF"}, Legs(Plan("D-AIPA")))
         Assert.Equal({"600-1050 KJFK", "1320-300 EGLL"}, Legs(Plan("G-BNLA")))
 
@@ -562,7 +583,8 @@ Public Class FPEditorTests
     ''' <summary>
     ''' Job 29: "Advance to Summer Time" keeps local times, so UTC times move back by the difference
     ''' of each airport's offsets (London, New York: 60 min; Baghdad none); "Retard" moves them forward
-    ''' again; an airport without offsets moves by the 60 min given.
+    ''' again; an airport without offsets moves by the 60 min given. Jobs 27-31 leave the list changed
+    ''' (unsaved).
     ''' </summary>
     <Fact>
     Public Sub SummerTimeShiftFollowsEachAirportsOffsets()
@@ -572,6 +594,9 @@ Public Class FPEditorTests
         Assert.Equal({"300-380 EGLL", "390-465 EDDF"}, Legs(Plan("D-AIPA")))
         ' EDDF-ORBS: departures from Frankfurt move, the arrival in Baghdad does not.
         Assert.Equal({"660-1020 ORBS", "1140-1370 EDDF"}, Legs(Plan("D-AIPC")))
+        ' The file line gives each arrival as departure + duration.
+        Assert.Contains("11:00,17:00,330,F,0420,ORBS,19:00,22:50", File_Handling.FPListItemToFileLine(Plan("D-AIPC"), True, True))
+        Assert.True(Common.bFPListChanged)
         ListFP.AdjustFPTimes(60)
         Assert.Equal({"600-1050 KJFK", "1320-300 EGLL"}, Legs(Plan("G-BNLA")))
         Assert.Equal({"720-1020 ORBS", "1140-1430 EDDF"}, Legs(Plan("D-AIPC")))
@@ -596,6 +621,7 @@ Public Class FPEditorTests
         Assert.Equal({"1860-1930 LFPG", "1980-2050 EDDF", "4740-4815 EHAM", "4890-4950 EDDF"}, Legs(Plan("D-AIPB")))
         Answering(Sub() f.mnuFP_AdjustDays.PerformClick(), sInput:="-1")
         Assert.Equal({"420-490 LFPG", "540-610 EDDF", "3300-3375 EHAM", "3450-3510 EDDF"}, Legs(Plan("D-AIPB")))
+        Assert.True(Common.bFPListChanged)
         Assert.Equal({"600-1050 KJFK", "1320-300 EGLL"}, Legs(Plan("G-BNLA")))
         Answering(Sub() f.mnuFP_AdjustDays.PerformClick(), sInput:="-1")
         Assert.Equal({"9060-9130 LFPG", "9180-9250 EDDF", "1860-1935 EHAM", "2010-2070 EDDF"}, Legs(Plan("D-AIPB")))
@@ -620,6 +646,7 @@ Public Class FPEditorTests
             End Sub)
         Assert.Equal({1, 1, 100, 1}, Common.listFP_Main.Select(Function(p) p.Level).ToArray)
         Assert.Equal(1, ActivityLevel.nMode)
+        Assert.True(Common.bFPListChanged)
 
         Answering(Sub() ActivityLevel.Open(), stepForm:=
             Sub(frm)
