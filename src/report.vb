@@ -131,11 +131,15 @@ Public Class Report
         nTop = 40
 
         'Setup global framework for reading print layout on page
+        ' The page is drawn in points on both runtimes (Mono's print Graphics draws in points
+        ' whatever its PageUnit says, and has an empty VisibleClipBounds).
+        e.Graphics.PageUnit = GraphicsUnit.Point
         nHeight = font_PrintPage.GetHeight(e.Graphics)
-        ' For example, a page height of 1100 and a line height of 14 give (1100-80)/14, which
-        ' rounds to 73 rows. Text starts at row 2, and page 1 gives two more rows to the report
-        ' title. The height is taken in the units the page is drawn in (points under Mono).
-        nRows = (e.Graphics.VisibleClipBounds.Height - nTop - 40) / nHeight
+        ' PageBounds is in 1/100 inch, so 72/100 of it is the page height in points. For example,
+        ' an A4 page of 1169 gives 841 points, and a line height of 11 gives (841-80)/11, which
+        ' rounds to 69 rows. Text starts at row 2, and page 1 gives two more rows to the report
+        ' title.
+        nRows = (e.PageBounds.Height * 72 / 100 - nTop - 40) / nHeight
 
         nLine = 2
 
