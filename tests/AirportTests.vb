@@ -239,7 +239,13 @@ Public Class AirportTests
             ' As a loaded set with an unknown airport leaves it (listAirport.MakeTempAirport).
             File.WriteAllLines(SPFile("Airport_Temp.dat"), {"EGCC,N53* 21.22000',W02* 16.50000',257", "LSZH,N47* 27.48000',E08* 32.88000',1416"})
             listAirport.MakeAirportIndicesLists()
+            listAirport.MakeAirportIndicesLists()
             Assert.Equal({"EGCC", "LSZH"}, Common.listAirports_Temp)
+            ' A loaded set's unknown airport joins the list by its code.
+            listAirport.MakeTempAirport(New listAP.APListItem With {.ICAO = "EGPH", .Latitude = 55.95, .Longitude = -3.37})
+            Assert.Equal({"EGCC", "EGPH", "LSZH"}, Common.listAirports_Temp)
+            File.WriteAllLines(SPFile("Airport_Temp.dat"), {"EGCC,N53* 21.22000',W02* 16.50000',257", "LSZH,N47* 27.48000',E08* 32.88000',1416"})
+            listAirport.MakeAirportIndicesLists()
 
             Using boxes As New UiDriver()
                 AirportEditor.listICAO = Common.listAirports_Temp
@@ -289,6 +295,10 @@ Public Class AirportTests
                     ed.tbAPFile.Text = sFile
                     CallPrivate(ed, "GetBulkUpdateFile", sFile)
                     Assert.Equal("EGPH", ed.tbICAO.Text)
+                    ' An IATA code given to one airport is not stored for the later ones.
+                    Enter(ed.tbIATA, "EDI")
+                    ed.rbFS9.Checked = True
+                    Press(ed.btnApply)
                     ed.chkReplace.Checked = True
                     Raise(ed.chkReplace, "OnMouseClick", New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 5, 5, 0))
                     ed.rbFS9.Checked = True
@@ -307,6 +317,9 @@ Public Class AirportTests
             Assert.Equal({"United Kingdom", "England", "London", "Heathrow", "N51* 28.70000'", "W00* 27.70000'"}, sEGLL.Take(6))
             Assert.StartsWith("25.30", sEGLL(6))
             Assert.Equal("LHR", sEGLL(10))
+            Dim listCodes() As String = File.ReadAllLines(SPFile("ICAO-IATA.dat"))
+            Assert.Contains("EGPH,EDI", listCodes)
+            Assert.DoesNotContain(listCodes, Function(s) s.EndsWith(","))
         Finally
             Restore()
         End Try

@@ -118,6 +118,8 @@ Public Class FileSetTests
     <Fact>
     Public Sub MergeAddsSecondSetAndKeepsTheFirst()
         Start(Common.FSVER_FS9)
+        File_Handling.LoadMainFile(SetFile("Flightplans_Merge.txt"))
+        Dim sBgl As String = Compile(Common.FSVER_FS9, "Traffic_Merged.bgl")
         File_Handling.LoadMainFile(SetFile("Flightplans_Test.txt"))
         ' Main's and the editor's "Merge": LoadFile into the lists already held.
         Assert.True(File_Handling.LoadFile(SetFile("Flightplans_Merge.txt"), Common.listFP_Main, Common.listAC_Main, Common.listAP_Main))
@@ -128,6 +130,10 @@ Public Class FileSetTests
         Assert.Equal(12, Common.listAP_Main.Count)
         Assert.Equal("Test Airways", Utilities.GetCfgItem(Common.listCfg, 0, "Airline"))
         Assert.Equal(SetFile("Flightplans_Test.txt"), Common.sCurrentFPFile)
+        ' A traffic file merged in doubles the (halved) cruise speeds of its own aircraft only.
+        File_Handling.LoadMainFile(SetFile("Flightplans_Test.txt"))
+        Assert.True(File_Handling.LoadFile(sBgl, Common.listFP_Main, Common.listAC_Main, Common.listAP_Main))
+        Assert.Equal({490, 447, 453, 447, 452}, Common.listAC_Main.Select(Function(ac) ac.Cruise))
     End Sub
 
     <Fact>
@@ -241,6 +247,13 @@ Public Class FileSetTests
         Assert.Equal(5, File.ReadAllBytes(sFSX)(224))
         Assert.Equal(1, Compiler.IsTrafficFile(sFS9, True))
         Assert.Equal(0, Compiler.IsTrafficFile(sFSX, True))
+        ' The old-file check of "Compile and Save" finds the airline's files whatever the case of "traffic".
+        Dim sScenery As String = Common.sPath_FS9 & "\Scenery\World\Scenery"
+        File.Copy(sFS9, sScenery & "\Traffic_TestAirways_2024.bgl")
+        File.Copy(sFS9, sScenery & "\traffic_Test_Airways_2023.bgl")
+        Dim listOld As New List(Of String)
+        GetType(CompileDialog).GetMethod("CheckForOldFiles", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {listOld, sScenery, "Test Airways", sFS9, Common.FSVER_FS9})
+        Assert.Equal(2, listOld.Count)
 
         Dim listFP As New List(Of ListFP.FPListItem), listAC As New List(Of listAC.ACListItem), listAP As New List(Of listAP.APListItem)
         Assert.True(Compiler.DecompileTrafficBGL(sFS9, listAP, listAC, listFP, False))

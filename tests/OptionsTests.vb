@@ -195,12 +195,26 @@ Public Class OptionsTests
     ''' <summary>Counts the pages a print makes, drawing them on a bitmap instead of sending them.</summary>
     Private Class PageCounter
         Inherits Drawing.Printing.PrintController
-        Friend nPages As Integer
-        Private ReadOnly bmp As New Drawing.Bitmap(850, 1200)
+        Friend nPages, nLines As Integer
+        Private bmp As Drawing.Bitmap
+        ' A blank page of the paper's size in points at 72 dpi, as Mono's print Graphics draws.
         Public Overrides Function OnStartPage(ByVal document As Drawing.Printing.PrintDocument, ByVal e As Drawing.Printing.PrintPageEventArgs) As Drawing.Graphics
             nPages += 1
-            Return Drawing.Graphics.FromImage(bmp)
+            bmp = New Drawing.Bitmap(e.PageBounds.Width * 72 \ 100, e.PageBounds.Height * 72 \ 100)
+            bmp.SetResolution(72, 72)
+            Dim g As Drawing.Graphics = Drawing.Graphics.FromImage(bmp)
+            g.Clear(Drawing.Color.White)
+            Return g
         End Function
+        ' Counts the rows of text that start at the left margin, 50 (the heading and the lines).
+        Public Overrides Sub OnEndPage(ByVal document As Drawing.Printing.PrintDocument, ByVal e As Drawing.Printing.PrintPageEventArgs)
+            Dim bWasInk As Boolean
+            For y As Integer = 0 To bmp.Height - 1
+                Dim bInk As Boolean = Enumerable.Range(48, 6).Any(Function(x) bmp.GetPixel(x, y).R < 128)
+                If bInk AndAlso Not bWasInk Then nLines += 1
+                bWasInk = bInk
+            Next
+        End Sub
     End Class
 
     ''' <summary>
@@ -225,6 +239,8 @@ Public Class OptionsTests
             rep.PrintDocument1.PrintController = pc
             Press(rep.btnPrint)
             Assert.InRange(pc.nPages, 2, 3)
+            ' Every line is on a page: 150 and the heading "Observations:".
+            Assert.Equal(151, pc.nLines)
             pc.nPages = 0
             rep.tbReport.Text = "Line 1" & vbCrLf & "Line 2"
             Press(rep.btnPrint)

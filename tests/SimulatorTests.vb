@@ -172,6 +172,10 @@ Public Class SimulatorTests
                 Assert.Equal(1, SceneryLibrary(f, sRemote, True, "AIFP Sim FSX"))
                 Assert.EndsWith(String.Join(vbCrLf, {"", "[Area.004]", "Title=AIFP Sim FSX", "Local=", "Remote=" & sRemote, _
                                                      "Active=TRUE", "Required=FALSE", "Layer=4", ""}), File.ReadAllText(Path.Combine(sSims, "ProgramData", "Microsoft", "FSX", "scenery.cfg")))
+                ' The search finds it again by its Remote path.
+                sName = ""
+                Assert.Equal(0, SceneryLibrary(f, sRemote, False, sName))
+                Assert.Equal("AIFP Sim FSX", sName)
 
                 ' Nothing is written without a folder, or without an installed simulator.
                 Assert.Equal(-1, SceneryLibrary(f, "", True, "AIFP Sim FSX"))
