@@ -373,10 +373,10 @@ Public Class AircraftEditor
 	End Sub
 
 	Private Sub cbAircraft_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbAircraft.TextChanged
-		' Only typing in the focused box marks the title as renamed. Selecting from the list does
-		' not.
-		If cbAircraft.Focused And cbAircraft.SelectedIndex <> -1 Then
-			If Not cbAircraft.Text.Equals(cbAircraft.SelectedItem.ToString, StringComparison.OrdinalIgnoreCase) Then
+		' Only typing in the focused box over a listed title marks that title as renamed. Selecting
+		' from the list does not. SelectedIndex is not asked: Mono sets it to -1 at the first key.
+		If cbAircraft.Focused And cbAircraft.FindStringExact(sLastSelectedTitle) <> -1 Then
+			If cbAircraft.FindStringExact(cbAircraft.Text) = -1 Then
 				bAircraftTitleChanged = True
 			End If
 		End If
