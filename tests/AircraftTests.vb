@@ -66,11 +66,14 @@ Public Class AircraftTests
         Return Common.listFP_Main.Where(Function(fp) fp.ACRefNo = nRefNo).Select(Function(fp) fp.ACReg).ToList
     End Function
 
-    ' The repaint archive named in aifp.cfg [Repaints]: [fltsim.x].txt and a texture folder.
+    ' The repaint archive named in aifp.cfg [Repaints]: a [fltsim.x].txt whose first block is
+    ' another livery, and a texture folder nested in another folder.
     Private Shared Sub MakeRepaintZip(ByVal sZip As String)
         Using zip As System.IO.Compression.ZipArchive = System.IO.Compression.ZipFile.Open(sZip, System.IO.Compression.ZipArchiveMode.Create)
-            System.IO.Compression.ZipFileExtensions.CreateEntryFromFile(zip, Path.Combine(Data, "fltsim_Iberia.txt"), "[fltsim.x].txt")
-            Using sw As New StreamWriter(zip.CreateEntry("texture.IBE/A321_T.bmp").Open)
+            Using sw As New StreamWriter(zip.CreateEntry("[fltsim.x].txt").Open)
+                sw.Write("[fltsim.x]" & vbCrLf & "title=AI A321 Vueling" & vbCrLf & "texture=VLG" & vbCrLf & vbCrLf & File.ReadAllText(Path.Combine(Data, "fltsim_Iberia.txt")))
+            End Using
+            Using sw As New StreamWriter(zip.CreateEntry("Iberia A321/texture.IBE/A321_T.bmp").Open)
                 sw.Write("texture stand-in")
             End Using
         End Using
@@ -202,6 +205,29 @@ Public Class AircraftTests
         Assert.Equal(20, BitConverter.ToInt32(aMdl, 28))
         Assert.Equal(20, AircraftCfg.GetModelRadius(sFolder, listAgain, sTitle))
         Assert.EndsWith("texture.BA/Thumbnail.jpg", AircraftCfg.GetImageFilePath(sFolder, listAgain, sTitle).Replace("\", "/"))
+
+        ' The editor's Update: Heavy ticked is written as the "1" it reads, and typing over the
+        ' selected title renames it.
+        AircraftEditor.iSelect = -1
+        Using ui As New UiDriver, frm As New AircraftEditor
+            frm.Show()
+            frm.tbFolder.Text = sFolder
+            CallPrivate(frm, "GetAircraftData")
+            frm.cbAircraft.SelectedIndex = frm.cbAircraft.FindStringExact("AI A320 Lufthansa")
+            frm.cbAircraft.Focus()
+            ' Keys typed into the combo's edit box (Mono's private textbox_ctrl), over its selected text.
+            Dim tb As Windows.Forms.TextBox = CType(GetType(Windows.Forms.ComboBox).GetField("textbox_ctrl", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm.cbAircraft), Windows.Forms.TextBox)
+            tb.SelectAll()
+            For Each c As Char In "AI A319 Lufthansa"
+                Dim m As Windows.Forms.Message = Windows.Forms.Message.Create(tb.Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero)
+                GetType(Windows.Forms.Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tb, {m})
+            Next
+            frm.chkHeavy.Checked = True
+            frm.btnSaveToFile.Focus()
+            Press(frm.btnSaveToFile)
+        End Using
+        AircraftCfg.GetAircraftCfgByPath(sFolder, listAgain)
+        Assert.Equal("1", AircraftCfg.GetAIDataItem(listAgain, "AI A319 Lufthansa", "atc_heavy"))
     End Sub
 
     ' Job 37: Substitute (MissingACs): the [seek] criteria of aifp.cfg list the installed
@@ -279,6 +305,14 @@ Public Class AircraftTests
         Next
         listAC.DeleteACListItem_List(Common.listAC_Main, listUsed, False)
         Assert.Equal({1, 2, 4, 5}, Common.listAC_Main.Select(Function(ac) ac.RefNo))
+
+        ' FPE Delete Single (Selected) Aircraft with none selected says so.
+        Using ui As New UiDriver
+            FPEditor.Open(-1)
+            FPEditor.frmFPEditor.mnuAC_DeleteSelected.PerformClick()
+            FPEditor.frmFPEditor.Close()
+            Assert.Equal("No aircraft is currently selected", ui.Texts(0))
+        End Using
 
         listAC.DeleteACListItem_RefNo(Common.listAC_Main, 4, True)
         Assert.Equal({1, 2, 5}, Common.listAC_Main.Select(Function(ac) ac.RefNo))
@@ -399,8 +433,14 @@ Public Class AircraftTests
     Public Sub Job47_ArchiveIsStagedUnderTheAircraftTitle()
         Reset()
         LoadTestSet()
-        MakeRepaintZip(Path.Combine(Common.sFolder_Repaints, "Iberia_A321.zip"))
-        Assert.True(Common.ScanRepaints(True))
+        ' Assign stores the archive's full path, here a rooted path outside the Repaints folder.
+        Dim sZip As String = Path.Combine(sSims, "Iberia_A321.zip")
+        MakeRepaintZip(sZip)
+        Assert.True(Common.ScanRepaints(False))
+        Common.listMissingACs.Single.ArchiveName = sZip
+        Using frm As New MissingACs
+            frm.UnpackArchive(0, False)
+        End Using
         Dim sStaged As String = Path.Combine(Common.sFolder_Repaints, "AI A321 Iberia")
         Assert.True(File.Exists(Path.Combine(sStaged, "texture.IBE", "A321_T.bmp")))
         Dim listFltsim As New List(Of String)
@@ -408,7 +448,8 @@ Public Class AircraftTests
         Assert.Equal("[fltsim.x]", listFltsim(0))
         Assert.Equal("IBE", Utilities.GetCfgItem(listFltsim, 0, "texture"))
         Assert.True(Common.listMissingACs.Single.RepaintAvailable)
-        Assert.False(Directory.Exists(Path.Combine(Common.sFolder_Repaints, "Iberia_A321_Unzip")))
+        Assert.Single(listFltsim.Where(Function(s) s.StartsWith("[")))
+        Assert.False(Directory.Exists(Path.Combine(sSims, "Iberia_A321_Unzip")))
     End Sub
 
     ' Job 48: Install: the staged repaint goes into the aircraft whose .air file and model folder
@@ -458,6 +499,26 @@ Public Class AircraftTests
         Assert.Equal({"6", "AI B737-800 Delta-N371DA", "453"}, {ac.RefNo.ToString, ac.Title, ac.Cruise.ToString})
         Assert.Equal({"N371DA"}, Plans(6))
         Assert.Empty(Plans(4))
+
+        ' The button's passes (registration, not installed, base aircraft) each start from empty
+        ' lists, so the second pass applies its own aircraft.
+        Dim queueRegs As New Queue(Of String)({"G-EUPA", "EC-JDR", ""})
+        Dim listSeen As New List(Of Windows.Forms.Form)
+        Using frm As New Main_Panel, ui As New UiDriver(Function(sText) Windows.Forms.DialogResult.No,
+                                                         Sub(f)
+                                                             If listSeen.Contains(f) Then Return
+                                                             listSeen.Add(f)
+                                                             If f.GetType Is GetType(Windows.Forms.Form) Then
+                                                                 f.Controls.OfType(Of Windows.Forms.TextBox).Single.Text = queueRegs.Dequeue
+                                                                 f.DialogResult = Windows.Forms.DialogResult.OK
+                                                             ElseIf TypeOf f Is SelectFromList Then
+                                                                 CType(f, SelectFromList).lbList.SelectedIndex = 0
+                                                                 CType(f, SelectFromList).btnGo.PerformClick()
+                                                             End If
+                                                         End Sub)
+            Raise(frm.btnSingleLivery, "OnClick", EventArgs.Empty)
+        End Using
+        Assert.Equal({"AI A319 British Airways-G-EUPA", "AI A321 Iberia-EC-JDR"}, Common.listAC_Main.Skip(6).Select(Function(a) a.Title))
     End Sub
 
     ' Job 51: Add Special Liveries: both [SpecialLivery.N] records are listed; installing one makes
