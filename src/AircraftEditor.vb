@@ -395,7 +395,7 @@ Public Class AircraftEditor
 				iSelected = cbAircraft.FindStringExact(sSelected)
 				cbAircraft.Items(iSelected) = cbAircraft.Text
 				sLastSelectedTitle = cbAircraft.Text
-				If Not AircraftCfg.SaveAIDataItem(listAircraftCfg, sSelected, "title", cbAircraft.Text, True) Then
+				If AircraftCfg.SaveAIDataItem(listAircraftCfg, sSelected, "title", cbAircraft.Text, True) Then
 					bAircraftDataChanged = True
 					bAircraftTitleChanged = False
 				End If

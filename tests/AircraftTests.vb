@@ -225,6 +225,8 @@ Public Class AircraftTests
             frm.chkHeavy.Checked = True
             frm.btnSaveToFile.Focus()
             Press(frm.btnSaveToFile)
+            frm.Close()
+            Assert.DoesNotContain(ui.Texts, Function(s) s.StartsWith("You have edited"))
         End Using
         AircraftCfg.GetAircraftCfgByPath(sFolder, listAgain)
         Assert.Equal("1", AircraftCfg.GetAIDataItem(listAgain, "AI A319 Lufthansa", "atc_heavy"))
