@@ -312,7 +312,8 @@ Public Class AircraftTests
         Using ui As New UiDriver
             FPEditor.Open(-1)
             FPEditor.frmFPEditor.mnuAC_DeleteSelected.PerformClick()
-            FPEditor.frmFPEditor.Close()
+            FPEditor.frmFPEditor.Dispose()
+            FPEditor.frmFPEditor = Nothing
             Assert.Equal("No aircraft is currently selected", ui.Texts(0))
         End Using
 
