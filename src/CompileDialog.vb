@@ -936,8 +936,8 @@ Begin:
                sFolder, _
                 Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.bgl")
                 ' GetFiles returns full paths, so sNewFileName must also be a full path for the
-                ' file being written to be excluded. Names starting "traffic" in any case count.
-                If GetLastPathElement(sFile).StartsWith("traffic", StringComparison.OrdinalIgnoreCase) AndAlso Not sFile.Equals(sNewFileName, StringComparison.OrdinalIgnoreCase) AndAlso IsOldFiles(sFile, sAirline) Then
+                ' file being written to be excluded.
+                If Not sFile.Equals(sNewFileName, StringComparison.OrdinalIgnoreCase) AndAlso IsOldFiles(sFile, sAirline) Then
                     ' Adding 1 to iCutLength removes the folder and its trailing backslash,
                     ' leaving only the file name.
                     listFiles.Add(sFile.Substring(iCutLength + 1) & _
@@ -958,7 +958,7 @@ Begin:
             For Each sFile As String In My.Computer.FileSystem.GetFiles( _
                sFolder2, _
                 Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.bgl")
-                If GetLastPathElement(sFile).StartsWith("traffic", StringComparison.OrdinalIgnoreCase) AndAlso Not sFile.Equals(sNewFileName, StringComparison.OrdinalIgnoreCase) AndAlso IsOldFiles(sFile, sAirline) Then
+                If Not sFile.Equals(sNewFileName, StringComparison.OrdinalIgnoreCase) AndAlso IsOldFiles(sFile, sAirline) Then
                     listFiles.Add(sFile.Substring(iCutLength + 1) & _
                         " (" & sFolder2 & ")")
                 End If
@@ -968,16 +968,18 @@ Begin:
     End Sub
     Private Shared Function IsOldFiles(ByVal sPath_File As String, ByVal sAirline As String) As Boolean
         '********************************************************************************************
-        '   Check whether the file name contains the airline name
+        '   Check whether the file name starts with "traffic" (in any case) and contains the
+        '   airline name
         '
         ' Inputs:   sPath_File      Path to the file to check
         '           sAirline        Airline name to search for
-        ' Returns:  True            The file name contains the airline name
+        ' Returns:  True            The file name is a traffic file's and contains the airline name
         '           False           It does not
         '********************************************************************************************
 
         Dim sFileName As String
         sFileName = GetLastPathElement(sPath_File)
+        If Not sFileName.StartsWith("traffic", StringComparison.OrdinalIgnoreCase) Then Return False
 
         ' String.IndexOf is case-sensitive here. Three spellings are tried: "Air One", "AirOne"
         ' and "Air_One". This is only reached with a non-empty airline, because of the check in
