@@ -116,8 +116,8 @@ Public Class ActivityLevel
                 ' Passing 0 matches every aircraft and ranks all plans together.
                 Call SetActivityLevel(0, listUsedAPs)
             End If
-            FPEditor.FPListChanged(1, True, -2)
         End If
+        FPEditor.FPListChanged(1, True, -2)
         Me.Close()
     End Sub
 

@@ -199,10 +199,6 @@ Public Class AircraftEditor
 
 					DisplayAircraftData()
 					EnableButtons()
-					bHeavy = chkHeavy.Checked
-					bAirline = tbAirline.Text <> ""
-					bParkingCodes = tbParkingCodes.Text <> ""
-					bParkingTypes = tbParkingTypes.Text <> ""
 					' For a new list entry, the list cruise speed starts from the cfg value.
 					If iSelect < 0 Then tbCruiseSpeed_List.Text = tbCruiseSpeed.Text
 
@@ -264,6 +260,10 @@ Public Class AircraftEditor
 					tbAirline.Text = AircraftCfg.GetAIDataItem(listAircraftCfg, sTitle, "atc_airline")
 					tbParkingTypes.Text = AircraftCfg.GetAIDataItem(listAircraftCfg, sTitle, "atc_parking_types")
 					tbParkingCodes.Text = AircraftCfg.GetAIDataItem(listAircraftCfg, sTitle, "atc_parking_codes")
+					bHeavy = chkHeavy.Checked
+					bAirline = tbAirline.Text <> ""
+					bParkingCodes = tbParkingCodes.Text <> ""
+					bParkingTypes = tbParkingTypes.Text <> ""
 					tbATCModel.Text = AircraftCfg.GetAIDataItem(listAircraftCfg, sTitle, "atc_model")
 					' If the AI section has no atc_model, the [general] value is used.
 					If tbATCModel.Text = "" Then tbATCModel.Text = AircraftCfg.GetAircraftCfgItem(listAircraftCfg, "[general]", "atc_model")
@@ -608,7 +608,7 @@ Public Class AircraftEditor
 			If sTitle <> "" Then
 				If AircraftCfg.SaveAIDataItem(listAircraftCfg, sTitle, "atc_id", tbTailNo.Text, True) AndAlso _
 				 AircraftCfg.SaveAircraftCfgItem(listAircraftCfg, "[reference speeds]", "cruise_speed", tbCruiseSpeed.Text) Then
-					' The final arguments are the flags captured in GetAircraftData when this data
+					' The final arguments are the flags captured in DisplayAircraftData when this data
 					' was displayed.
 					If AircraftCfg.SaveAIDataItem(listAircraftCfg, sTitle, "atc_heavy", IIf(chkHeavy.Checked, "1", "0").ToString, bHeavy) AndAlso _
 					  AircraftCfg.SaveAIDataItem(listAircraftCfg, sTitle, "atc_airline", tbAirline.Text, bAirline) AndAlso _

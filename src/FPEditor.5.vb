@@ -125,7 +125,8 @@ Partial Public Class FPEditor
     End Sub
 
     Private Sub mnuAP_ConfirmTemp_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuAP_ConfirmTemp.Click
-        OpenAirportEditor(listAirports_Temp)
+        ' The editor walks a copy: each Apply rebuilds listAirports_Temp without the airport applied.
+        OpenAirportEditor(New List(Of String)(listAirports_Temp))
         APListChanged(-1, True, -2)
     End Sub
 

@@ -230,6 +230,19 @@ Public Class AircraftTests
         End Using
         AircraftCfg.GetAircraftCfgByPath(sFolder, listAgain)
         Assert.Equal("1", AircraftCfg.GetAIDataItem(listAgain, "AI A319 Lufthansa", "atc_heavy"))
+
+        ' A title picked from the list once the folder is read: Heavy unticked is written as "0".
+        sFolder = FS9Aircraft("AI_B747-400")
+        Using ui As New UiDriver, frm As New AircraftEditor
+            frm.Show()
+            frm.tbFolder.Text = sFolder
+            CallPrivate(frm, "GetAircraftData")
+            frm.cbAircraft.SelectedIndex = frm.cbAircraft.FindStringExact("AI B747-400 British Airways")
+            frm.chkHeavy.Checked = False
+            Press(frm.btnSaveToFile)
+        End Using
+        AircraftCfg.GetAircraftCfgByPath(sFolder, listAgain)
+        Assert.Equal("0", AircraftCfg.GetAIDataItem(listAgain, "AI B747-400 British Airways", "atc_heavy"))
     End Sub
 
     ' Job 37: Substitute (MissingACs): the [seek] criteria of aifp.cfg list the installed

@@ -247,11 +247,15 @@ Public Class AirportTests
             File.WriteAllLines(SPFile("Airport_Temp.dat"), {"EGCC,N53* 21.22000',W02* 16.50000',257", "LSZH,N47* 27.48000',E08* 32.88000',1416"})
             listAirport.MakeAirportIndicesLists()
 
-            Using boxes As New UiDriver()
-                AirportEditor.listICAO = Common.listAirports_Temp
-                Using ed As New AirportEditor
-                    ed.Show()
-                    WaitFor(Function() ed.tbICAO.Text = "EGCC" AndAlso ed.tbLat.Text <> "", "EGCC in the editor")
+            ' Through the FP Editor's Airports menu; after Apply, Next still reaches LSZH. The boxes
+            ' that the step's buttons open are answered by the other driver's timer.
+            Dim bDone As Boolean = False
+            Using boxes As New UiDriver(), steps As New UiDriver(stepForm:=
+                Sub(frm)
+                    Dim ed As AirportEditor = TryCast(frm, AirportEditor)
+                    If ed Is Nothing OrElse bDone OrElse ed.tbLat.Text = "" Then Return
+                    bDone = True
+                    Assert.Equal("EGCC", ed.tbICAO.Text)
                     Assert.Equal("53.353667*", ed.tbLat.Text)
                     Assert.Equal("-02.275*", ed.tbLon.Text)
                     Assert.Equal("78.35", ed.tbElev.Text)
@@ -263,9 +267,16 @@ Public Class AirportTests
                     ed.rbFS9.Checked = True
                     Press(ed.btnApply)
                     Press(ed.btnSave)
+                    Press(ed.btnNext)
+                    Assert.Equal("LSZH", ed.tbICAO.Text)
                     ed.Close()
-                End Using
-                Assert.Equal("The data displayed for this airport is from external sources and may not be reliable.", boxes.Texts(0))
+                End Sub)
+                FPEditor.Open(-1)
+                FPEditor.frmFPEditor.mnuAP_ConfirmTemp.PerformClick()
+                FPEditor.frmFPEditor.Dispose()
+                FPEditor.frmFPEditor = Nothing
+                Assert.True(bDone)
+                Assert.Contains("The data displayed for this airport is from external sources and may not be reliable.", boxes.Texts.Concat(steps.Texts))
             End Using
 
             Assert.StartsWith("United Kingdom|England|Manchester|Manchester Intl|N53* 21.22000'|W02* 16.50000'|78.35", Record("EGCC"))

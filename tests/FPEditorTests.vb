@@ -631,7 +631,7 @@ Public Class FPEditorTests
     ''' <summary>
     ''' Job 31: activity levels. Proportional: plans flying more legs a week get the low end of the
     ''' range (the three daily plans 1%, the weekly plan 100%); uniform: every plan the "All traffic"
-    ''' level.
+    ''' level. Both mark the list changed.
     ''' </summary>
     <Fact>
     Public Sub ActivityLevelsFollowTheChosenMode()
@@ -648,6 +648,7 @@ Public Class FPEditorTests
         Assert.Equal(1, ActivityLevel.nMode)
         Assert.True(Common.bFPListChanged)
 
+        Common.bFPListChanged = False
         Answering(Sub() ActivityLevel.Open(), stepForm:=
             Sub(frm)
                 Dim al As ActivityLevel = TryCast(frm, ActivityLevel)
@@ -657,6 +658,7 @@ Public Class FPEditorTests
                 al.btnGo.PerformClick()
             End Sub)
         Assert.Equal({80, 80, 80, 80}, Common.listFP_Main.Select(Function(p) p.Level).ToArray)
+        Assert.True(Common.bFPListChanged)
         CloseEditor()
     End Sub
 
