@@ -229,6 +229,7 @@ Public Class OptionsTests
         For Each frm As Report In Windows.Forms.Application.OpenForms.OfType(Of Report).ToList
             frm.Close()
         Next
+        WaitFor(Function() Not Windows.Forms.Application.OpenForms.OfType(Of Report).Any, "the earlier reports to close")
         Common.OutputListMsg(listMsg, "Observations:", "Test Report", Nothing, Nothing, "")
         WaitFor(Function() Windows.Forms.Application.OpenForms.OfType(Of Report).Any, "the report")
         Dim rep As Report = Windows.Forms.Application.OpenForms.OfType(Of Report).Single

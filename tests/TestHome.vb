@@ -23,6 +23,9 @@ Friend Module TestHome
     End Function
 
     Friend Sub Prepare()
+        ' libgdiplus can corrupt its heap when the finalizer thread frees a font while a form
+        ' draws: the fonts of the forms that earlier tests left are freed here, while none draws.
+        GC.Collect() : GC.WaitForPendingFinalizers()
         If bReady Then Return
         For Each sFile As String In Directory.GetFiles(Path.Combine(Repo, "src", "Data"))
             File.Copy(sFile, Path.Combine(SP, Path.GetFileName(sFile)), True)
