@@ -773,6 +773,7 @@ Partial Class Main_Panel
         Me.pbLogo.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
         Me.pbLogo.TabIndex = 179
         Me.pbLogo.TabStop = False
+        Me.pbLogo.WaitOnLoad = True
         '
         'lblNumLegs
         '
