@@ -29,8 +29,6 @@ Public Class TrafficFileTests
         Common.listCfg.Clear()
         Common.sLastFileLoaded = ""
         With AIFP2.My.MyProject.Forms.Main_Panel
-            ' The header logo is loaded at once, as for a shown window, not by a background download.
-            .pbLogo.WaitOnLoad = True
             .rbFS9.Checked = (fFSVer = Common.FSVER_FS9)
             .rbFSX.Checked = (fFSVer = Common.FSVER_FSX)
         End With
