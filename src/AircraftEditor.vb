@@ -609,7 +609,7 @@ Public Class AircraftEditor
 				If AircraftCfg.SaveAIDataItem(listAircraftCfg, sTitle, "atc_id", tbTailNo.Text, True) AndAlso _
 				 AircraftCfg.SaveAircraftCfgItem(listAircraftCfg, "[reference speeds]", "cruise_speed", tbCruiseSpeed.Text) Then
 					' The final arguments are the flags captured in DisplayAircraftData when this data
-					' was displayed.
+					' was displayed, and raised by each successful Update since.
 					If AircraftCfg.SaveAIDataItem(listAircraftCfg, sTitle, "atc_heavy", IIf(chkHeavy.Checked, "1", "0").ToString, bHeavy) AndAlso _
 					  AircraftCfg.SaveAIDataItem(listAircraftCfg, sTitle, "atc_airline", tbAirline.Text, bAirline) AndAlso _
 					  AircraftCfg.SaveAIDataItem(listAircraftCfg, sTitle, "atc_parking_types", tbParkingTypes.Text, bParkingTypes) AndAlso _
@@ -624,6 +624,11 @@ Public Class AircraftEditor
 							GoTo FAILED
 						End If
 						If AircraftCfg.SaveAircraftCfg(tbFolder.Text, listAircraftCfg) Then
+							' An item this Update wrote counts as there before for the next one.
+							bHeavy = bHeavy Or chkHeavy.Checked
+							bAirline = bAirline Or tbAirline.Text <> ""
+							bParkingTypes = bParkingTypes Or tbParkingTypes.Text <> ""
+							bParkingCodes = bParkingCodes Or tbParkingCodes.Text <> ""
 							bAircraftDataChanged = False
 							bAircraftSizeChanged = False
 							MessageBox_NonModal.MsgBox_NonModal("The ""aircraft.cfg""/""sim.cfg"" file has been updated.", 0, 2000, False)

@@ -240,6 +240,17 @@ Public Class AircraftTests
             frm.cbAircraft.SelectedIndex = frm.cbAircraft.FindStringExact("AI B747-400 British Airways")
             frm.chkHeavy.Checked = False
             Press(frm.btnSaveToFile)
+            AircraftCfg.GetAircraftCfgByPath(sFolder, listAgain)
+            Assert.Equal("0", AircraftCfg.GetAIDataItem(listAgain, "AI B747-400 British Airways", "atc_heavy"))
+
+            ' Shown again with "0", then two Updates in one display: ticked, then unticked, ends as "0".
+            frm.btnSaveToFile.Focus()
+            frm.cbAircraft.SelectedIndex = frm.cbAircraft.FindStringExact("AI B747-400 Lufthansa")
+            frm.cbAircraft.SelectedIndex = frm.cbAircraft.FindStringExact("AI B747-400 British Airways")
+            frm.chkHeavy.Checked = True
+            Press(frm.btnSaveToFile)
+            frm.chkHeavy.Checked = False
+            Press(frm.btnSaveToFile)
         End Using
         AircraftCfg.GetAircraftCfgByPath(sFolder, listAgain)
         Assert.Equal("0", AircraftCfg.GetAIDataItem(listAgain, "AI B747-400 British Airways", "atc_heavy"))
