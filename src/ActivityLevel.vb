@@ -72,7 +72,7 @@ Public Class ActivityLevel
             nTemp = Utilities.MakeInt(sTemp, "*")
             ' A rejected entry is stored as -1, which keeps every mode disabled until it is
             ' corrected.
-            If (sTemp.Length = 1 And nTemp = 0) Or (sTemp.Length = 2 And nTemp < 10) Or (sTemp.Length = 3 And nTemp <> 100) Then
+            If (sTemp.Length = 1 And nTemp = 0) Or (sTemp.Length = 2 And nTemp < 10) Or (sTemp.Length = 3 And nTemp <> 100) Or sTemp.Length > 3 Then
                 nTemp = -1
                 MsgBox("Invalid activity level entry")
             End If
