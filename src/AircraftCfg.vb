@@ -174,11 +174,11 @@ Module AircraftCfg
           End If
         Next
         If bFolderName Then listFolders.Sort()
-        If bClosedBar Then CloseProgressBar_1()
       Else
         MsgBox("Unable to access aircraft folders.")
       End If
     End If
+    If bClosedBar Then CloseProgressBar_1()
     Return bGotAny
   End Function
 
