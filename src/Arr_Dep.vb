@@ -67,6 +67,7 @@ Public Class Arr_Dep
         ' differ slightly in width.
         iReturn = SendMessage(lbDepartures.Handle, LB_SETTABSTOPS, New System.IntPtr(pArrTabsDep.Length), ptrDepTabs)
         hdlDepTabs.Free()
+        hdlArrTabs.Free()
 
         Timetable_Init()
 
@@ -293,7 +294,7 @@ Public Class Arr_Dep
 
 
             If legAD2.Dest_ICAO.Equals(strNameICAO, StringComparison.OrdinalIgnoreCase) Then
-                aryADTime = AdjustForTimeZone_DOW(ltTime, False, legAD2.Dest_UTCOffset_Std, legAD2.Dest_UTCOffset_Std, legAD2.DOW)
+                aryADTime = AdjustForTimeZone_DOW(ltTime, False, legAD2.Dest_UTCOffset_Std, legAD2.Dest_UTCOffset_Sum, legAD2.DOW)
                 ' Brings FPIndex in line with the day shift the local time zone caused, so each
                 ' day's plan index sits under the day shown.
                 AdjustFPIndex(legAD2.FPIndex, aryADTime, legAD2.DOW)
@@ -306,7 +307,7 @@ Public Class Arr_Dep
                       FormatDOW(ltTime, legAD2.Dest_UTCOffset_Std, legAD2.Dest_UTCOffset_Sum, legAD2.DOW, legAD2.Repeat)))
                 End If
             ElseIf legAD2.Orig_ICAO.Equals(strNameICAO, StringComparison.OrdinalIgnoreCase) Then
-                aryADTime = AdjustForTimeZone_DOW(legAD2.DepTime, False, legAD2.Orig_UTCOffset_Std, legAD2.Orig_UTCOffset_Std, legAD2.DOW)
+                aryADTime = AdjustForTimeZone_DOW(legAD2.DepTime, False, legAD2.Orig_UTCOffset_Std, legAD2.Orig_UTCOffset_Sum, legAD2.DOW)
                 AdjustFPIndex(legAD2.FPIndex, aryADTime, legAD2.DOW)
                 ' if all days selected or only day corresp to day in dow matrix is selected add this leg to listbox
                 If iDepDOWSelected < 0 OrElse aryADTime(iDepDOWSelected) Then
@@ -478,6 +479,7 @@ Public Class Arr_Dep
         myProcess.StartInfo.WindowStyle = ProcessWindowStyle.Normal
 
         myProcess.Start()
+        myProcess.Dispose()
 
     End Sub
 
@@ -555,6 +557,7 @@ Public Class Arr_Dep
 
         ' The remaining text, from the day columns on, is appended as is. A line with no tab is
         ' returned whole.
+        tDisplay.Dispose()
         Return s & item.Substring(i)
     End Function
 
