@@ -96,7 +96,7 @@ Public Class CheckForUpdate
                 If data.GetUpperBound(0) < 1 OrElse data(0).Trim = "" OrElse data(1).Trim = "" Then
                     sError = sCorrupt
                     Exit Try
-                ElseIf String.Compare(data(0), "2.1.21", StringComparison.OrdinalIgnoreCase) > 0 Then
+                ElseIf IsNewerVersion(data(0)) Then
                     Dim i As Integer
                     Dim Result As MsgBoxResult
 
@@ -110,7 +110,7 @@ Public Class CheckForUpdate
                             Exit Try
                         End If
                         sZipSave = Application.StartupPath & "\" & sZipName
-                        If Not sURL.StartsWith("http://", StringComparison.OrdinalIgnoreCase) Then sURL = sRemotePath & "/" & sURL
+                        If Not sURL.StartsWith("http://", StringComparison.OrdinalIgnoreCase) AndAlso Not sURL.StartsWith("https://", StringComparison.OrdinalIgnoreCase) Then sURL = sRemotePath & "/" & sURL
                         urlUpdate = New Uri(sURL)
                         Beep()
                         If Not Utilities.FileExists(sZipSave, False) Then
@@ -186,6 +186,10 @@ Public Class CheckForUpdate
             End If
         End If
         If nReTrys >= 0 Then
+            If wc IsNot Nothing Then
+                RemoveHandler wc.DownloadFileCompleted, AddressOf DownloadComplete
+                wc.Dispose()
+            End If
             wc = New System.Net.WebClient()
             AddHandler wc.DownloadFileCompleted, AddressOf DownloadComplete
             wc.CachePolicy = New System.Net.Cache.RequestCachePolicy(System.Net.Cache.RequestCacheLevel.NoCacheNoStore)
@@ -194,6 +198,18 @@ Public Class CheckForUpdate
         End If
 
     End Sub
+
+    Private Shared Function IsNewerVersion(ByVal sVersion As String) As Boolean
+        Dim sNew() As String = sVersion.Trim.Split("."c)
+        Dim sCur() As String = AIFP_THIS_VERSION.Split("."c)
+        For i As Integer = 0 To Math.Max(sNew.Length, sCur.Length) - 1
+            Dim n As Integer = 0, c As Integer = 0
+            If i < sNew.Length AndAlso Not Integer.TryParse(sNew(i).Trim, n) Then Return String.Compare(sVersion, AIFP_THIS_VERSION, StringComparison.OrdinalIgnoreCase) > 0
+            If i < sCur.Length Then c = CInt(sCur(i))
+            If n <> c Then Return n > c
+        Next
+        Return False
+    End Function
 
    Private Sub Form_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         If frmAutoUpdate IsNot Nothing Then
