@@ -319,7 +319,7 @@ Public Class CollectAirports
 
 
         Dim header(56) As Byte
-        Dim bglInfo As FileStream
+        Dim bglInfo As FileStream = Nothing
         Dim index As Integer
         Dim index_Dir As Integer
         Dim index_Sub As Integer
@@ -567,7 +567,7 @@ Public Class CollectAirports
                                 If sVer.Equals("FS9", StringComparison.OrdinalIgnoreCase) Then
                                     'Spell out an abbreviated Saint
                                     If airportdata(BASE_COUNTRY).StartsWith("St.", StringComparison.OrdinalIgnoreCase) Then _
-                                         airportdata(BASE_COUNTRY) = "Saint" _
+                                         airportdata(BASE_COUNTRY) = "Saint " _
                                                     & (airportdata(BASE_COUNTRY) & " ").Substring(3).Trim
                                     'Remove a comma from a Netherlands, The
                                     If airportdata(BASE_COUNTRY).Equals("Netherlands, The", _
@@ -594,10 +594,14 @@ Public Class CollectAirports
             bglInfo.Close()
             bglInfo.Dispose()
 
+        Catch ex As UnauthorizedAccessException When Not bGetAll
+            Throw
         Catch ex As Exception
             MsgBox("Unable to extract airport data from """ & sPath & """." _
                             & vbNewLine & ex.Message)
             bError = True
+        Finally
+            If bglInfo IsNot Nothing Then bglInfo.Close()
         End Try
 
         Return Not (bError Or bAbort)
