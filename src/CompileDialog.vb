@@ -493,7 +493,7 @@ Friend Class CompileDialog
     '   the current parameters
     '*************************************************************************
 
-    Private Sub rbVersion_Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbFS9.CheckedChanged, rbFS9.CheckedChanged
+    Private Sub rbVersion_Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbFS9.CheckedChanged, rbFSX.CheckedChanged
         '*****************************************************************************
         '   Calculate and populate the revised load/save location based on the selected
         '   FS version radio button.  Fires when the radio buttons are changed.
@@ -738,14 +738,14 @@ Begin:
                     For Each ap As listAP.APListItem In listAP_Main
 
                         ' BinarySearch assumes sApprovedAPs is already sorted with the same ASCII
-                        ' comparer. A negative result is still accepted when the entry at index -i
-                        ' equals the ICAO ignoring case. The -i < Count test keeps that index
+                        ' comparer. A negative result is still accepted when the entry at index Not i
+                        ' equals the ICAO ignoring case. The (Not i) < Count test keeps that index
                         ' inside the list.
                         i = sApprovedAPs.BinarySearch(ap.ICAO, New Utilities.AsciiCompare)
                         'BinarySearch gets into all sorts of weird trouble for non present icaos.
-                        If i < 0 AndAlso -i < sApprovedAPs.Count() AndAlso _
-                            sApprovedAPs(-i).Equals(ap.ICAO, StringComparison.OrdinalIgnoreCase) Then
-                            i = -i
+                        If i < 0 AndAlso (Not i) < sApprovedAPs.Count() AndAlso _
+                            sApprovedAPs(Not i).Equals(ap.ICAO, StringComparison.OrdinalIgnoreCase) Then
+                            i = Not i
                         End If
                         If i >= 0 Then
                             lstAP.Add(ap)
