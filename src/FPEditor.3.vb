@@ -70,9 +70,9 @@ Partial Public Class FPEditor
                                lgTNG.Orig_UTCOffset_Std, lgTNG.Orig_UTCOffset_Sum)
             End If
         End If
-        ' The destination is checked only when the origin passed and under the same condition as
-        ' the origin.
-        If Not bError And (tbOrig.Text <> "" Or Not fDOW_Loop) Then
+        ' The destination is checked only when the origin passed, and in multi-edit only when its
+        ' own box is not blank.
+        If Not bError And (tbDest.Text <> "" Or Not fDOW_Loop) Then
             sICAO = ValidateAirport(listAP_Main, tbDest.Text, False, False, False, fTargetFSVer, True)
             bError = (sICAO = "*") Or (sICAO = "")
             If bError Then
@@ -432,10 +432,11 @@ Partial Public Class FPEditor
                         bCancel = Not SaveFP(FormatFPforSave(False), iItem)
                     End If
 
-                    ' A failed save is only reported here, and the function still returns True.
+                    ' A failed save is reported here, and the function then returns False.
                     If bCancel Then
                         sz = sDlg & "  The changes could not be saved."
                         MsgBox(sz)
+                        Return False
                     End If
                 End If
             Else
