@@ -216,12 +216,13 @@ Partial Public Class FPEditor
 
                 ' First, sort the list in ascending order:
                 listIntegers_DOW.Sort()
+                SL_Last_Before_Update = listIntegers_DOW.Count - 1
 
                 ' Next, being the deletions from the bottom of the list in 
                 ' order to keep preceding list index values from changing
                 ' as the List item are deleted:
                 For DOWIndex = listIntegers_DOW.Count - 1 To 0 Step -1
-                    If SelectedIndexCollection(DOWIndex) = SL_Last_Before_Update Then ClearLegData()
+                    If DOWIndex = SL_Last_Before_Update Then ClearLegData()
                     ' Indexes are removed from highest to lowest after the sort, so each removal
                     ' leaves the lower indexes still pointing to the same legs.
                     ClearLegListItem(listIntegers_DOW(DOWIndex))
