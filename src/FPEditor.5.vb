@@ -371,7 +371,7 @@ Partial Public Class FPEditor
         Dim n As Integer
 
         If lbAP.SelectedIndices.Count = 1 Then
-            n = GetAirportIndex_ICAO(GetAPListItem_Index(listAP_Main, lbAP.SelectedIndex).ICAO)
+            n = GetAirportIndex_ICAO(GetAPListItem_Index(listAP_Main, GetAPListIndex_lbIndex(lbAP.SelectedIndex)).ICAO)
         Else
             n = -1
         End If
@@ -380,6 +380,7 @@ Partial Public Class FPEditor
 
     Private Sub lbCity_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles lbCity.DoubleClick
         Dim sBase As TextBox
+        If lbCity.SelectedItem Is Nothing Then Exit Sub
         lbCity.Visible = False
         ' The target box is the one whose text still ends in "?", as left by the search in
         ' tbAirport_TextChanged.
@@ -488,7 +489,7 @@ Partial Public Class FPEditor
                 n = GetRepeatFromChk()
                 ' Times that do not fit the new period cancel the switch. bCurrentFPWeekRepeat
                 ' then keeps the old period.
-                If Val(tbDepTime.Text) >= n Or Val(tbUserETA.Text) >= n Then
+                If RepeatTimePart(tbDepTime.Text, n) >= n Or RepeatTimePart(tbUserETA.Text, n) >= n Then
                     sMsg = "Arrival and/or departure times are not valid for this repeat period."
                     MsgBox(sMsg)
                     bCancelled = True
@@ -512,6 +513,17 @@ Partial Public Class FPEditor
             End If
         End If
     End Sub
+
+    Private Function RepeatTimePart(ByVal s As String, ByVal nRepeat As Integer) As Integer
+        Dim x As Integer
+        s = s.Trim
+        If s = "" Then Return 0
+        ' Only the time before any "+" or "-" day suffix is compared with the period.
+        x = s.IndexOf("+")
+        If x < 0 Then x = s.IndexOf("-")
+        If x > 0 Then s = s.Substring(0, x)
+        Return TimeValue(s, nRepeat)
+    End Function
 
     Private Sub tbLeg_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles tbFN.TextChanged, tbDepTime.TextChanged, tbUserETA.TextChanged, tbAlt.TextChanged
         ' Programmatic filling while a leg is parsed must not mark the leg as edited.
