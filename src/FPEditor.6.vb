@@ -231,6 +231,8 @@ Partial Public Class FPEditor
                             ' Assumes lbFP positions match listFP_Main one to one. lbFP_DrawItem
                             ' relies on the same thing.
                             tt.SetToolTip(lbFP, ListFP.FormatFP_Tabular(File_Handling.FPListItemToFileLine(listFP_Main(Index), False, True), False))
+                        Else
+                            tt.SetToolTip(lbFP, "")
                         End If
                     End Using
                 End If
@@ -603,7 +605,10 @@ Partial Public Class FPEditor
         ' refuses, the previous leg is reselected before the display list is rebuilt.
         If iMouseOverItem_LG <> iLastSelectedLG AndAlso lbLegs.SelectedIndices.Count = 1 Then
 
-            If Not OKforNewLeg() Then lbLegs.SelectedIndex = iLastSelectedLG
+            If Not OKforNewLeg() Then
+                lbLegs.SelectedIndex = iLastSelectedLG
+                iMouseOverItem_LG = iLastSelectedLG
+            End If
 
             iLastSelectedLG = iMouseOverItem_LG
             ListLG.MakeLGDisplayCtrlList(listLG_Main, listLG_DpyCtrl, chkConsolidate.Checked)
