@@ -104,8 +104,9 @@ Public Class FPTextEditor
                 End If
             Else
                 'any text to be saved as comment
+                li = New ListFP.FPListItem
                 li.ACRefNo = -1
-                li.ACReg = tbEdit.Text
+                li.ACReg = tbEdit.Text.Substring(i, iNext - i)
             End If
 
 store:
