@@ -33,7 +33,6 @@ Public Class FPTimetable
         Handles MyBase.FormClosing
 
         ' Clearing the shared reference makes the next Open create a new form.
-        frmFPTimetable.Dispose()
         frmFPTimetable = Nothing
     End Sub
 
