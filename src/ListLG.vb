@@ -140,7 +140,7 @@ Module ListLG
 
             If leg_.ArrTime <> -2500 Then               'ArrTime is specified in leg_
                 leg.ArrTime = leg_.ArrTime      'possibly unnormalized
-                If nRepeat <= 1440 Then
+                If nRepeat > 0 And nRepeat <= 1440 Then
                     nShortRepeat = nRepeat
                 Else
                     nShortRepeat = 1440
@@ -155,7 +155,11 @@ Module ListLG
             ElseIf leg_.DepTime <> -2500 Then
                 'DepTime is specified, and ArrTime is not
                 'Either leg_.Duration is good, or we just use leg.Duration
-                leg.ArrTime = (leg_.DepTime + leg.Duration) Mod nRepeat
+                If nRepeat > 0 Then
+                    leg.ArrTime = (leg_.DepTime + leg.Duration) Mod nRepeat
+                Else
+                    leg.ArrTime = (leg_.DepTime + leg.Duration) Mod 1440
+                End If
             End If
 
             If leg_.FN <> -1 Then
@@ -358,7 +362,7 @@ Module ListLG
                 End If
             Next
             If iDay <= 6 Then
-                If leg.Index_DOW(iDay) < listLG_DpyCtrl.Count Then
+                If leg.Index_DOW(iDay) < listLG_Main.Count Then
                     Return leg.Index_DOW(iDay)
                 End If
             End If
@@ -418,8 +422,8 @@ Module ListLG
         'But I want to check here to make sure the consoldiation is ok.
         If bConsolidate Then
             For iLG_Main = 0 To listLG_DpyCtrl.Count - 1
+                leg = listLG_DpyCtrl(iLG_Main)
                 If Not leg.Consolidated Then        'don't use this leg if previously consolidated
-                    leg = listLG_DpyCtrl(iLG_Main)
                     ' From here the leg holds time of day only, so it can be compared with legs on
                     ' other days.
                     leg.DepTime = leg.DepTime Mod 1440
