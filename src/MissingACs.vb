@@ -120,7 +120,7 @@ Public Class MissingACs
 
             'Determine the height of the listbox
             lbMissing.Height = Math.Min( _
-                                        (Screen.GetWorkingArea(Me).Width \ 2), _
+                                        (Screen.GetWorkingArea(Me).Height \ 2), _
                                         (lbMissing.ItemHeight * System.Math.Max(5, listMissingACs.Count) + 5))
 
             'Determine whether a horizontal scrollbar is necessary for the listboxMissingACs
@@ -352,10 +352,9 @@ Public Class MissingACs
             With listMissingACs(iIndex)
                 'If there's a repaint ready to be installed do that
                 If .RepaintAvailable Then
-                    ' These handlers are called with a Nothing sender. In btnInstall_Click that
-                    ' fails the "sender Is btnInstall" test, so a double-click runs the Install
-                    ' All path over every entry with RepaintAvailable, not only this row.
-                    btnInstall_Click(Nothing, Nothing)
+                    ' btnInstall is passed as the sender so btnInstall_Click installs only the
+                    ' selected rows, not every entry with RepaintAvailable.
+                    btnInstall_Click(btnInstall, Nothing)
                 ElseIf SelectFromList.IsDialogOpen Then
                     btnSubstitute_Click(Nothing, Nothing)
                 ElseIf (.URL <> "") Then
@@ -438,6 +437,10 @@ Public Class MissingACs
                 If Not FileExists(sFile, False) Then
                     MsgBox("The archive file for """ & item.Title & """ is not in the ""Repaints"" folder.  Please locate it")
                     sFile = GetFileToOpen("", False, "", "zip", "Select archive file")
+                    If sFile <> "" Then
+                        item.ArchiveName = sFile
+                        UpdateMissingACs(item, listInstalls(iIndex))
+                    End If
                 End If
                 'Attempt an unzip
                 If sFile <> "" Then
@@ -544,13 +547,10 @@ Public Class MissingACs
             End If
         Next
         If frmMissingACs IsNot Nothing Then
-            ' The row removed from lbMissing is the selected row, not the entry matched above.
-            ' Rows stay aligned with listMissingACs only when the removed aircraft is the selected
-            ' row.
-            iNext = lbMissing.SelectedIndex
+            ' The row removed from lbMissing is the entry matched above, so rows stay aligned
+            ' with listMissingACs whichever row is selected.
             If (iNext >= 0) And (iNext < lbMissing.Items.Count) Then
-                Dim iSIndex As Integer = lbMissing.SelectedIndex
-                lbMissing.Items.RemoveAt(iSIndex)
+                lbMissing.Items.RemoveAt(iNext)
                 If lbMissing.Items.Count > 0 Then
                     lbMissing.Refresh()
                     ' If the last row was removed, selection moves to the new last row. Otherwise
@@ -740,7 +740,11 @@ Public Class MissingACs
                         UpdateMissingACs(Item, iIndex)
                     End If
                     If sFile <> "" Then
-                        If ReadTextFile_List(sFile, listFltSim) <= 0 Then Exit Sub
+                        If ReadTextFile_List(sFile, listFltSim) <= 0 Then
+                            bUnpackMsgBox = False
+                            DeleteFolder(sFolderUnzip, False)
+                            Exit Sub
+                        End If
                         For iFltSim = listFltSim.Count - 1 To 0 Step -1
                             ' Only [fltsim.*] headers and lines with an "=" after the first
                             ' character are kept, so comments and prose in the text file are
@@ -813,6 +817,8 @@ Public Class MissingACs
                                     Loop
                                 Else
                                     MsgBox("The file """ & Item.FltSimFile & """ in the repaint archive """ & Item.ArchiveName & """ appears to be in a non-standard format.")
+                                    bUnpackMsgBox = False
+                                    DeleteFolder(sFolderUnzip, False)
                                     Exit Sub
                                 End If
                             End If
@@ -1179,7 +1185,6 @@ Public Class MissingACs
                 If Not bAttachment_Ui_Variation Then
                     sVar = GetCfgItem(listCfg, FindCfgSection(listCfg, 0, "[main]"), "Airline")
                     If sVar <> "" Then SaveCfgItem(listFltsim, 0, "ui_variation", sVar)
-                    SaveCfgItem(listFltsim, 0, "ui_variation", GetCfgItem(listCfg, FindCfgSection(listCfg, 0, "[main]"), "Airline"))
                 End If
                 If Not bAttachment_ATC_Parking_Codes Then
                     sVar = GetCfgItem(listCfg, FindCfgSection(listCfg, 0, "[main]"), "Airline_ICAO")
