@@ -55,6 +55,10 @@ Public Class ProgressBar
         nPBValue_1 = 0
         sPBInform_1 = sInform
         sPBOwner_1 = sOwner
+        If tmrPB_1 IsNot Nothing Then
+            tmrPB_1.Stop()
+            tmrPB_1.Dispose()
+        End If
         tmrPB_1 = New Windows.Forms.Timer
         AddHandler tmrPB_1.Tick, AddressOf CreateProgressBar_1
         tmrPB_1.Interval = 500
@@ -72,6 +76,10 @@ Public Class ProgressBar
         nPBValue_2 = 0
         sPBInform_2 = sInform
         sPBOwner_2 = sOwner
+        If tmrPB_2 IsNot Nothing Then
+            tmrPB_2.Stop()
+            tmrPB_2.Dispose()
+        End If
         tmrPB_2 = New Windows.Forms.Timer
         AddHandler tmrPB_2.Tick, AddressOf CreateProgressBar_2
         tmrPB_2.Interval = 500
@@ -88,11 +96,12 @@ Public Class ProgressBar
     ''' </summary>
     Public Shared Sub CreateProgressBar_1(ByVal sender As Object, ByVal e As System.EventArgs)
         'Used to call the progress bar at the timed interval
+        tmrPB_1.Stop()
+        tmrPB_1.Dispose()
+        tmrPB_1 = Nothing
         If frmProgressBar_1 Is Nothing Then
             frmProgressBar_1 = New ProgressBar
             OpenPB(frmProgressBar_1, nPBMax_1, nPBValue_1, sPBInform_1, sPBOwner_1)
-            tmrPB_1.Stop()
-            tmrPB_1.Dispose()
         End If
         ' The caller's work runs on the UI thread, so this lets the new window paint.
         Application.DoEvents()
@@ -100,11 +109,12 @@ Public Class ProgressBar
 
     Public Shared Sub CreateProgressBar_2(ByVal sender As Object, ByVal e As System.EventArgs)
         'Used to call the progress bar at the timed interval
+        tmrPB_2.Stop()
+        tmrPB_2.Dispose()
+        tmrPB_2 = Nothing
         If frmProgressBar_2 Is Nothing Then
             frmProgressBar_2 = New ProgressBar
             OpenPB(frmProgressBar_2, nPBMax_2, nPBValue_2, sPBInform_2, sPBOwner_2)
-            tmrPB_2.Stop()
-            tmrPB_2.Dispose()
         End If
         Application.DoEvents()
     End Sub
@@ -194,6 +204,7 @@ Public Class ProgressBar
         If tmrPB_1 IsNot Nothing Then
             tmrPB_1.Stop()
             tmrPB_1.Dispose()
+            tmrPB_1 = Nothing
         End If
     End Sub
 
@@ -225,12 +236,14 @@ Public Class ProgressBar
     Private Sub Form_Closing(ByVal sender As Object, _
         ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         'Allows the form to be redisplayed again
+        listPB.Remove(Me)
         If sender Is frmProgressBar_1 Then
             frmProgressBar_1.Dispose()
             frmProgressBar_1 = Nothing
             If tmrPB_1 IsNot Nothing Then
                 tmrPB_1.Stop()
                 tmrPB_1.Dispose()
+                tmrPB_1 = Nothing
             End If
         Else
             frmProgressBar_2.Dispose()
@@ -248,6 +261,7 @@ Public Class ProgressBar
         pb.Text = "AI Flight Planner"
         pb.Top = Main_Panel.Top + CInt(Main_Panel.Size.Height / 5 * listPB.Count)
         pb.Left = Main_Panel.Left + CInt(Main_Panel.Size.Width / 5 * listPB.Count)
+        listPB.Add(pb)
         pb.lblInform.Text = sInform
 
         ' ProgressBar.Maximum is an Integer. For example, 3,000,000,000 becomes 2,147,483,647.
@@ -258,9 +272,15 @@ Public Class ProgressBar
         Else
             ' If we don't enter the maximum value, assume 50 and auto-increment the pb every 100 ms
             nMax = 50
-            AddHandler tmrPB_1.Tick, AddressOf pb.AutoIncrementPB
-            tmrPB_1.Interval = 100
-            tmrPB_1.Start()
+            Dim tmrLoop As New Windows.Forms.Timer
+            AddHandler tmrLoop.Tick, AddressOf pb.AutoIncrementPB
+            tmrLoop.Interval = 100
+            If pb Is frmProgressBar_1 Then
+                tmrPB_1 = tmrLoop
+            Else
+                tmrPB_2 = tmrLoop
+            End If
+            tmrLoop.Start()
         End If
 
         ' Maximum is set before Value because Value must lie within Minimum..Maximum. A negative
@@ -338,7 +358,6 @@ Public Class ProgressBar
         End If
 
         Application.DoEvents()
-        IncrementPB(frmProgressBar_1, 1)
     End Sub
 
     ''' <summary>
