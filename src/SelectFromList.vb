@@ -53,6 +53,7 @@ Friend Class SelectFromList
         End If
         'Combobox: Add sComboBox to items after any operator added into the List
         If sComboBox <> "" Then
+            frmListSelect.cbSelect.Items.Clear()
             For Each s In listComboBoxItems
                 frmListSelect.cbSelect.Items.Add(s)
             Next
