@@ -172,7 +172,7 @@ Public Class SpecialLivery
         g.Dispose()
     End Sub
 
-    Private Sub Form_Closing(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.FormClosing
+    Private Sub Form_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.FormClosed
         'Clean up
         frmSpecialLivery.Dispose()
         ' Clearing the shared reference lets the next open call create a fresh dialog instead of
@@ -445,9 +445,9 @@ Public Class SpecialLivery
                             For i = 0 To Common.listFP_Main.Count - 1
                                 fpItem = Common.listFP_Main(i)
                                 For j = sReg.Count - 1 To 0 Step -1
-                                    ' Case-insensitive, untrimmed compare. An empty entry in sReg
-                                    ' matches every plan whose ACReg is blank.
-                                    If fpItem.ACReg.Equals(sReg(j), StringComparison.OrdinalIgnoreCase) Then Exit For
+                                    ' Case-insensitive, trimmed compare. Empty entries in sReg
+                                    ' are skipped.
+                                    If sReg(j).Trim() <> "" AndAlso fpItem.ACReg.Equals(sReg(j).Trim(), StringComparison.OrdinalIgnoreCase) Then Exit For
                                 Next
                                 ' After Exit For, j holds the matching index. When the loop runs
                                 ' out without a match, it ends at -1.
