@@ -73,8 +73,9 @@ Public Class Subset
     '--------------------------------------------------------------
     Private Sub ChooseACorAP(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbAC.CheckedChanged, rbAP.CheckedChanged, btnBase.Click
 
-        ' CheckedChanged also fires for the radio button being unchecked, so a switch between
-        ' aircraft and airports can rebuild the list twice.
+        ' CheckedChanged also fires for the radio button being unchecked; that event is ignored
+        ' so a switch between aircraft and airports rebuilds the list once.
+        If TypeOf sender Is RadioButton AndAlso Not DirectCast(sender, RadioButton).Checked Then Exit Sub
         MakeBaseList()
         DisplayList()
         EnableControls()
@@ -596,7 +597,7 @@ Public Class Subset
                             ' case-insensitive match.
                             nSearch = apListStr.BinarySearch(sICAO, New AsciiCompare)
                             If nSearch >= 0 Then Exit For
-                            If (0 - nSearch < apListStr.Count) AndAlso apListStr(0 - nSearch).Equals(sICAO, StringComparison.OrdinalIgnoreCase) Then Exit For
+                            If (-1 - nSearch < apListStr.Count) AndAlso apListStr(-1 - nSearch).Equals(sICAO, StringComparison.OrdinalIgnoreCase) Then Exit For
                         Next
                         bListAisles = (nNextLegToSearch < nHighLeg)
                     Else
@@ -615,7 +616,7 @@ Public Class Subset
                             Do While nSearch <= (fplist.Legs.Count - 1)
                                 sICAO = fplist.Legs(nSearch).Dest_ICAO
                                 nFound = apListStr.BinarySearch(sICAO, New AsciiCompare)
-                                If (nFound < 0) AndAlso (0 - nFound < apListStr.Count) AndAlso apListStr(0 - nFound).Equals(sICAO, StringComparison.OrdinalIgnoreCase) Then nFound = 0 - nFound
+                                If (nFound < 0) AndAlso (-1 - nFound < apListStr.Count) AndAlso apListStr(-1 - nFound).Equals(sICAO, StringComparison.OrdinalIgnoreCase) Then nFound = -1 - nFound
                                 If nFound >= 0 Then
                                     ' Removing the last leg merges it into leg 0, so the legs are
                                     ' treated as a cycle.
@@ -679,7 +680,7 @@ Public Class Subset
                 For n = listAP_Main.Count - 1 To 0 Step -1
                     sICAO = AIFP2.listAP.GetAPListItem_Index(listAP_Main, n).ICAO
                     m = al_fp.BinarySearch(sICAO, New AsciiCompare)
-                    If (m < 0) AndAlso (0 - m < al_fp.Count) AndAlso al_fp.Item(0 - m).Equals(sICAO, StringComparison.OrdinalIgnoreCase) Then m = 0 - m
+                    If (m < 0) AndAlso (-1 - m < al_fp.Count) AndAlso al_fp.Item(-1 - m).Equals(sICAO, StringComparison.OrdinalIgnoreCase) Then m = -1 - m
                     ' This step is not gated by any prompt. Any airport absent from al_fp is
                     ' removed, except in Exclusive airport mode, where only the selected airports
                     ' are removed instead.
