@@ -155,6 +155,7 @@ Public Class TimezoneEditor
                 ' Yes turns the entry being edited into the region-wide row, whose city is "-".
                 lblCity.Text = "-"
                 lblName.Text = "-"
+                nIndex_City = -1
             Else
                 ' No leaves nIndex_City at -1, so Apply can only add a new row.
                 nIndex_City = -1
@@ -182,10 +183,11 @@ Public Class TimezoneEditor
 
             ' The row is removed only when it belongs to this exact city. The region row itself
             ' has city "-", which is never removed this way when shown with a real city.
-            If sCity.Equals(lblCity.Text, StringComparison.OrdinalIgnoreCase) Then
+            If nIndex_City >= 0 AndAlso sCity.Equals(lblCity.Text, StringComparison.OrdinalIgnoreCase) Then
                 'DATA DIDN'T CHANGE
                 'DELETE THIS ONE FROM Timezone.dat IF CITIES MATCH
                 Common.listUTCOffsets.RemoveAt(nIndex_City)
+                nIndex_City = -1
 
                 bFileChanged = True
             End If
@@ -216,7 +218,7 @@ Public Class TimezoneEditor
 
             ' The same city replaces its old row in place. A different city is inserted at the
             ' found position, which pushes the old row down one place.
-            If sCity.Equals(lblCity.Text, StringComparison.OrdinalIgnoreCase) Then
+            If nIndex_City >= 0 AndAlso sCity.Equals(lblCity.Text, StringComparison.OrdinalIgnoreCase) Then
                 Common.listUTCOffsets.Item(nIndex_City) = Join(aTimeZone, "|")
             Else
 
@@ -267,9 +269,13 @@ Public Class TimezoneEditor
                 e.Cancel = True
             ElseIf nResponse = MsgBoxResult.Yes Then
                 SaveFile(Nothing, Nothing)
-                MessageBox_NonModal.MsgBox_NonModal( _
-                        "Updates saved to ""Timezone.dat"".", 0, 2000, False _
-                        )
+                If bFileChanged Then
+                    e.Cancel = True
+                Else
+                    MessageBox_NonModal.MsgBox_NonModal( _
+                            "Updates saved to ""Timezone.dat"".", 0, 2000, False _
+                            )
+                End If
             End If
         End If
 
