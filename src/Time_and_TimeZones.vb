@@ -132,7 +132,7 @@ Module Time_and_TimeZones
 			nVal = "+-".IndexOf((sTime & " ").Chars(nLen))
 			If nVal >= 0 Then
 				If nRepeat = (10080) Then nRepeat = 1440
-				nTime += Val(sTime.Chars(nLen + 1)) * nRepeat
+				If nVal = 1 Then nTime -= Val(sTime.Chars(nLen + 1)) * nRepeat Else nTime += Val(sTime.Chars(nLen + 1)) * nRepeat
 			End If
 		End If
 
@@ -152,11 +152,11 @@ Module Time_and_TimeZones
 		nDayAdj = AdjustForTimeZone_Time(nTimeMin, False, nRefOffset_Std, nRefOffset_Sum)
 		' A nonzero nAdjust counts as True; the shift is the display-zone day minus the
 		' reference-zone day, shown as e.g. "+1".
-		If nAdjust Then nDayAdj = AdjustForTimeZone_Time(nTimeMin, False, nRefOffset_Std, nRefOffset_Sum) : nDayadjDsp = (nTimeDisp \ nNewRepeat) - (nDayAdj \ nNewRepeat) Else nDayadjDsp = 0
+		If nAdjust <> 0 AndAlso nNewRepeat > 0 Then nDayAdj = AdjustForTimeZone_Time(nTimeMin, False, nRefOffset_Std, nRefOffset_Sum) : nDayadjDsp = (nTimeDisp \ nNewRepeat) - (nDayAdj \ nNewRepeat) Else nDayadjDsp = 0
 
 		nTimeDisp = NormalizeTime(nTimeDisp, nRepeat)
 		' A weekly time of 1965 shows as "1/08:45".
-		If bShowDay Then nTimeDay = nTimeDisp \ nNewRepeat : sTimeDay = nTimeDay.ToString & "/" Else sTimeDay = ""
+		If bShowDay AndAlso nNewRepeat > 0 Then nTimeDay = nTimeDisp \ nNewRepeat : sTimeDay = nTimeDay.ToString & "/" Else sTimeDay = ""
 		If nDayadjDsp Then
 			sTimeAdj = nDayadjDsp.ToString("0") : If nDayadjDsp > 0 Then sTimeAdj = "+" & sTimeAdj
 		Else
@@ -258,7 +258,7 @@ Module Time_and_TimeZones
 		Dim sOffsets As String = "", sTimezone As String
 
 		Count = 0 : Upper = listUTCOffsets.Count - 1
-		Dim sTZCode() As String : Dim sThisCode As String = "", nCount As Integer
+		Dim sTZCode() As String : Dim sThisCode As String = ""
 		Dim bByPass As Boolean = False
 		sStdTime = "" : sDSTTime = ""
 
@@ -278,7 +278,7 @@ Module Time_and_TimeZones
 			If (bByPass) Then Count += 1 : sOffsets = listUTCOffsets(Count) : bByPass = False
 			If String.Compare(sOffsets, sTimezone, StringComparison.OrdinalIgnoreCase) > 0 Then
 				sTZCode = Split(sOffsets, "|", -1)
-				If (sTZCode.GetUpperBound(0) <> 4) Then MsgBox("""Timezone.dat"" appears to be corrupt at " & nCount) : Exit While
+				If (sTZCode.GetUpperBound(0) <> 4) Then MsgBox("""Timezone.dat"" appears to be corrupt at " & Count) : Exit While
 				If (sOffsets.StartsWith(sTimezone, StringComparison.OrdinalIgnoreCase)) Then
 					sStdTime = sTZCode(3) : sDSTTime = sTZCode(3) : If sTZCode(4) <> "" Then sDSTTime = sTZCode(4)
 					If sTimezone.Equals(sCountry, StringComparison.OrdinalIgnoreCase) Then
