@@ -67,6 +67,7 @@ Public Class TreeView
         bChkUser1 = False
         bChkUser2 = False
         bChkUser3 = False
+        bChkUser4 = False
         sChkUser1 = ""
         sChkUser2 = ""
         sChkUser3 = ""
@@ -78,6 +79,7 @@ Public Class TreeView
         pGetAirportData = AddressOf GetBaseAirportData
         pAirportNameNodeText = Nothing
         pCheckedNode_AP = Nothing
+        pOnCheck_AP = Nothing
         sOpenAtPath = ""
         sFileTemplate = "*.*"
         pQualify_Dir = Nothing
@@ -182,8 +184,8 @@ Public Class TreeView
 
 
     Private Sub EnableControls()
-        ' Go is enabled only while at least one node is checked.
-        btnGo.Enabled = Not Me.GetFirstCheckedNode(tv.Nodes, Nothing) Is Nothing
+        ' Go is enabled while at least one node is checked or, without check boxes, while a node is selected.
+        btnGo.Enabled = Not Me.GetFirstCheckedNode(tv.Nodes, Nothing) Is Nothing OrElse (Not bCheckboxes AndAlso tv.SelectedNode IsNot Nothing)
     End Sub
 
     Private Sub chkUser1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkUser1.CheckedChanged
@@ -574,10 +576,14 @@ Public Class TreeView
         End If
     End Sub
     Friend Sub AfterCheck_AP(ByRef tvn As TreeNode)
+        Dim pSaved As ProcessCheckedNode_AP
         If Not pOnCheck_AP Is Nothing Then
             If tvn.FirstNode Is Nothing Then
                 nIndex_AP = 0                                                                          'rewind the data in order to process next airport data set
+                pSaved = pCheckedNode_AP
+                pCheckedNode_AP = pOnCheck_AP
                 Nodes_AP(tvn, True)                                                                    'get all intended airport nodes
+                pCheckedNode_AP = pSaved
             End If
         End If
     End Sub
@@ -721,13 +727,13 @@ Public Class TreeView
     End Function
     ''' <summary>
     ''' When bNext is False this reads the current entry without advancing; when True it reads the
-    ''' next one. It returns False when nIndex is already at or past the last entry. It also returns
+    ''' next one. It returns False when the entry to be read lies past the last entry. It also returns
     ''' False for an entry with an empty field 9, and since callers loop While this is True, they
     ''' stop at the first such entry.
     ''' </summary>
     Private Shared Function GetBaseAirportData(ByRef aplist As String(), ByRef nIndex As Integer, ByRef bNext As Boolean) As Boolean
 
-        If nIndex < listAirportList.Count - 1 Then
+        If nIndex < listAirportList.Count - 1 OrElse (Not bNext AndAlso nIndex < listAirportList.Count) Then
             If bNext Then
                 nIndex += 1
             End If
@@ -802,6 +808,7 @@ Public Class TreeView
 
     Friend Sub AfterExpand_Path(ByRef tvn As TreeNode)
         Dim nQualify_Dir As Integer = -1
+        Dim bDirQualified As Boolean = False
         Dim aryDirs As ObjectModel.ReadOnlyCollection(Of String)
         Dim aryFiles As ObjectModel.ReadOnlyCollection(Of String)
         Dim arySubFiles As ObjectModel.ReadOnlyCollection(Of String)
@@ -841,6 +848,7 @@ Public Class TreeView
                                     End If
                                     If nQualify_Dir >= 0 Then
                                         tvnDir = tvn.Nodes.Add(GetLastPathElement(sDir))
+                                        bDirQualified = True
                                         ' For a neutral result, the folder is expandable if it has
                                         ' any subfolder or a top-level file that passes
                                         ' pQualify_File. Without pQualify_File, any visible file
@@ -894,7 +902,7 @@ Public Class TreeView
                         Else
                             nQualify_Dir = 0                    'assume the default -- even tho there may be dirs (not visible), only qualifying files apply
                         End If
-                        If nQualify_Dir >= 0 Then           'don't process file search if no dir qualifies
+                        If nQualify_Dir >= 0 OrElse bDirQualified Then           'don't process file search if no dir qualifies
                             ' Top-level files are listed when files were requested or a file
                             ' filter exists.
                             If bFiles OrElse pQualify_File IsNot Nothing Then
@@ -917,7 +925,7 @@ Public Class TreeView
                                             If bAbort Then Exit For
                                         End If
                                     Next sFile
-                                    If tvn.FirstNode Is Nothing Then       'no files or folders passed the previous filters, mark dir unavailable (dimmed)
+                                    If tvn.FirstNode.NextNode Is Nothing Then       'no files or folders passed the previous filters, mark dir unavailable (dimmed)
                                         tvn.ForeColor = Color.Gray
                                         tvn.ImageKey = "empty"
                                         tvn.SelectedImageKey = "empty"
