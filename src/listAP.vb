@@ -346,7 +346,9 @@ Module listAP
     Friend Function DeleteListItemByICAO_AP(ByRef listAP As List(Of APListItem), sAP As String) As Boolean
 
         ' If exists, delete listAP item corresponding to sAP
-        DeleteAPListItem_Index(listAP, GetAPListIndex_ICAO(listAP, sAP), True)
+        Dim n As Integer = GetAPListIndex_ICAO(listAP, sAP)
+        DeleteAPListItem_Index(listAP, n, True)
+        Return n >= 0
     End Function
 #End Region
 
@@ -395,8 +397,8 @@ Module listAP
             ap = listAP(n)
 
             Dim ni As Integer = listUsedAPs.BinarySearch(ap.ICAO, New Utilities.AsciiCompare())
-            If ni < 0 AndAlso ni * -1 < listUsedAPs.Count AndAlso
-                listUsedAPs.Item(ni * -1).Equals(ap.ICAO, StringComparison.OrdinalIgnoreCase) Then ni = ni * -1
+            If ni < 0 AndAlso (-ni - 1) < listUsedAPs.Count AndAlso
+                listUsedAPs.Item(-ni - 1).Equals(ap.ICAO, StringComparison.OrdinalIgnoreCase) Then ni = -ni - 1
             If ni >= 0 Then ' if the sAPCode was found in our fpl list then keep it.
                 If Not FinishAPItemInList(listAP, ap, n, sMsg) Then ReportAPIssues(listReport, ap, sMsg)
             Else
