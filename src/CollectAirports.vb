@@ -1034,8 +1034,8 @@ Public Class CollectAirports
                                              ByRef nIndex As Integer, _
                                              ByRef bNext As Boolean) As Boolean
 
-        ' Returns False once nIndex is already at the last item, whether or not bNext is set.
-        If nIndex < lbAirportList.Items.Count - 1 Then
+        ' Returns False when the item to be read lies past the last item.
+        If nIndex < lbAirportList.Items.Count - 1 OrElse (Not bNext AndAlso nIndex < lbAirportList.Items.Count) Then
             'Get the next line from the tree airport file
             If bNext Then nIndex += 1
             sReturn = Split(lbAirportList.Items(nIndex).ToString, "|")

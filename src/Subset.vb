@@ -395,7 +395,7 @@ Public Class Subset
         'increments the airport index when bNext is set.
 
         '0=nCountry, 1=sRegion, 2=sCity, 3=sName, 4=nElev, 5=dLat, 6=dLon, 7=nMagVar, 8=bCloud, 9=sICAO, 10=sIATA
-        If nIndex < (listAP.Count - 1) Then
+        If nIndex < (listAP.Count - 1) OrElse (Not bNext AndAlso nIndex < listAP.Count) Then
 
             If bNext Then nIndex = nIndex + 1
 
