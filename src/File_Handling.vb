@@ -1060,9 +1060,9 @@ Module File_Handling
                                     ' Otherwise matches can be missed and used airports left out
                                     ' of the file.
                                     iIndex = listUsedAPs.BinarySearch(ap.ICAO, New Utilities.AsciiCompare)
-                                    If iIndex < 0 AndAlso -iIndex < listUsedAPs.Count AndAlso listUsedAPs.Item(-iIndex).Equals(ap.ICAO, StringComparison.OrdinalIgnoreCase)
+                                    If iIndex < 0 AndAlso -iIndex - 1 < listUsedAPs.Count AndAlso listUsedAPs.Item(-iIndex - 1).Equals(ap.ICAO, StringComparison.OrdinalIgnoreCase)
                                         'Always save airports used in FP if the ICAO has a corresponding destination
-                                        iIndex = -iIndex
+                                        iIndex = -iIndex - 1
                                     End If
                                 Else
                                     ' With no used-airport list, every airport is written.
