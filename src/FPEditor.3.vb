@@ -701,11 +701,10 @@ Partial Public Class FPEditor
 
     Private Sub ClearLegListItem(ByVal iIndex As Integer)
 
-        ' The same index is removed from both lists, so here they are treated as parallel. A
-        ' negative index clears both.
+        ' A negative index clears both lists. Otherwise the leg leaves the main list only; the
+        ' caller rebuilds the display list, which may hold fewer (consolidated) rows.
         If iIndex >= 0 Then
             listLG_Main.RemoveAt(iIndex)
-            listLG_DpyCtrl.RemoveAt(iIndex)
         Else
             listLG_Main.Clear()
             listLG_DpyCtrl.Clear()
