@@ -308,6 +308,28 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
+    ''' Job 19, deleting a leg: a consolidated Leg List row stands for the leg on each of its days,
+    ''' and Delete removes it from every one of them.
+    ''' </summary>
+    <Fact>
+    Public Sub DeletingAConsolidatedRowRemovesTheLegOnEachDay()
+        Start()
+        Dim fp As New ListFP.FPListItem
+        File_Handling.FPListItemFromFileLine("AC#2,D-AIPX,50%,Week,IFR,1/07:00,1/08:10,330,F,0410,LFPG,1/09:00,1/10:10,330,F,0411,EDDF," &
+                                             "3/07:01,3/08:10,330,F,0410,LFPG,3/09:00,3/10:10,330,F,0411,EDDF", New List(Of String), fp, Common.listAC_Main, Common.listAP_Main)
+        Common.listFP_Main.Add(fp)
+        FPEditor.Open(4)
+        Dim f As FPEditor = FPEditor.frmFPEditor
+        f.chkConsolidate.Checked = True
+        Raise(f, "chkConsolidate_Checked", f.chkConsolidate, Click)
+        Assert.Equal(2, f.lbLegs.Items.Count)
+        f.lbLegs.SelectedIndex = 0
+        Assert.Single(Answering(Sub() f.btnLegDelete.PerformClick()))
+        Assert.Equal({"EDDF", "EDDF"}, Common.listLG_Main.Select(Function(l) l.Dest_ICAO).ToArray)
+        CloseEditor()
+    End Sub
+
+    ''' <summary>
     ''' Job 20: "Selected FP to Text Editor" and "Replace" put the edited plan in place of plan 4,
     ''' typed on one line or several; a plan with a warning is stored only when the user says to save
     ''' anyway.
@@ -344,6 +366,17 @@ Public Class FPEditorTests
         Assert.Contains("Leg 02: Departure scheduled before", Assert.Single(listText))
         Assert.Equal(4, Common.listFP_Main.Count)
         Assert.Equal({"720-1020 ORBS", "780-1080 EDDF"}, Legs(Common.listFP_Main(3)))
+
+        ' "Add" with a comment line after the plan stores the comment as an item of its own.
+        Answering(Sub() f.OpenFPTextEditor(), Function(s) Windows.Forms.DialogResult.Yes,
+            Sub(frm)
+                Dim te As FPTextEditor = TryCast(frm, FPTextEditor)
+                If te Is Nothing Then Return
+                te.tbEdit.Text = sNew & vbLf & "// D-AIPC from May"
+                te.btnAdd.PerformClick()
+                te.Close()
+            End Sub)
+        Assert.Equal({"D-AIPC", "// D-AIPC from May"}, Common.listFP_Main.Skip(4).Select(Function(p) p.ACReg).ToArray)
         CloseEditor()
     End Sub
 
@@ -689,6 +722,16 @@ Public Class FPEditorTests
         Assert.Equal(420, listDpy(0).DepTime)
         Assert.Equal("LFPG", listDpy(0).Dest_ICAO)
         Assert.Equal({-1, 1, -1, 3, -1, -1, -1}, listDpy(1).Index_DOW)
+
+        ' A day row merged into an earlier row takes no later legs: Wednesday's 07:04 is 2 min from
+        ' Tuesday's merged 07:02 but 3 min from the row's 07:01, so it keeps a row of its own.
+        fp = New ListFP.FPListItem
+        File_Handling.FPListItemFromFileLine("AC#2,D-AIPY,50%,Week,IFR,1/07:00,1/08:10,330,F,0410,LFPG,1/09:00,1/10:10,330,F,0411,EDDF," &
+                                             "2/07:02,2/08:10,330,F,0410,LFPG,2/09:00,2/10:10,330,F,0411,EDDF," &
+                                             "3/07:04,3/08:10,330,F,0410,LFPG,3/09:00,3/10:10,330,F,0411,EDDF", New List(Of String), fp, Common.listAC_Main, Common.listAP_Main)
+        ListLG.MakeLegList(lstLegs, fp, 447)
+        ListLG.MakeLGDisplayCtrlList(lstLegs, listDpy, True)
+        Assert.Equal({"0 2 -1", "-1 -1 4", "1 3 5"}, listDpy.Select(Function(l) String.Join(" ", l.Index_DOW.Skip(1).Take(3))).ToArray)
     End Sub
 
 End Class

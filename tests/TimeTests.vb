@@ -25,6 +25,8 @@ Public Class TimeTests
         Assert.Equal(1860, Time_and_TimeZones.TimeValue("07:00+1", 1440))
         Assert.Equal(1860, Time_and_TimeZones.TimeValue("07:00+1", 10080))
         Assert.Equal(1140, Time_and_TimeZones.TimeValue("07:00+1", 720))
+        ' "-1" is one period earlier: an arrival shown on the day before its departure's day.
+        Assert.Equal(-1020, Time_and_TimeZones.TimeValue("07:00-1", 1440))
         ' Seconds over 30 round up, carrying past midnight into the next day (Saturday to Sunday).
         Assert.Equal(751, Time_and_TimeZones.TimeValue("12:30:45", 1440))
         Assert.Equal(0, Time_and_TimeZones.TimeValue("6/23:59:45", 10080))
