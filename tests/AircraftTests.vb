@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 32-51: the aircraft list, the installed aircraft (aircraft.cfg, .mdl), missing aircraft
+''' The aircraft list, the installed aircraft (aircraft.cfg, .mdl), missing aircraft
 ''' and repaints, single and special liveries. Each test runs on a fresh copy of the simulator
 ''' stand-ins with FS9 as target and the test set of tests/Data/aircraft (its aircraft list has
 ''' installed, missing (AC#2), unused (AC#3) and duplicated (AC#5) titles). Dialogs are skipped by
@@ -80,10 +80,10 @@ Public Class AircraftTests
     End Sub
 
     '--------------------------------------------------------------------------------------------
-    ' Job 32: FPE Aircraft > Load, Merge, Save As (LoadFile with only the aircraft list, SaveToFile
+    ' FPE Aircraft > Load, Merge, Save As (LoadFile with only the aircraft list, SaveToFile
     ' with bACOnly).
     <Fact>
-    Public Sub Job32_LoadMergeAndSaveAircraftList()
+    Public Sub LoadMergeAndSaveAircraftList()
         Reset()
         Dim sDir As String = Path.Combine(sSims, "lists")
         Directory.CreateDirectory(sDir)
@@ -102,10 +102,10 @@ Public Class AircraftTests
                      File.ReadAllLines(sOut))
     End Sub
 
-    ' Job 33: FPE "Send Aircraft List to Text Editor" writes Work\Aircraft_TE.txt, hands it to the
+    ' FPE "Send Aircraft List to Text Editor" writes Work\Aircraft_TE.txt, hands it to the
     ' desktop and reloads it; an untouched file gives back the same list.
     <Fact>
-    Public Sub Job33_TextEditorFileReloadsTheSameList()
+    Public Sub TextEditorFileReloadsTheSameList()
         Reset()
         LoadTestSet()
         Dim listBefore As List(Of String) = Common.listAC_Main.Select(Function(ac) File_Handling.ACListItemToFileLine(ac)).ToList
@@ -129,10 +129,10 @@ Public Class AircraftTests
         Assert.Equal(0, Common.nHighestACRefNo)
     End Sub
 
-    ' Job 34: FPE Bulk-Add: CollectAircraft lists every installed title with its folder and
+    ' FPE Bulk-Add: CollectAircraft lists every installed title with its folder and
     ' cruise; MakeACListItem in mode -2 adds them and refuses a title already in the list.
     <Fact>
-    Public Sub Job34_BulkAddAddsInstalledTitlesOnce()
+    Public Sub BulkAddAddsInstalledTitlesOnce()
         Reset()
         Dim listAvailable As New List(Of ACFileItem)
         Using frm As New CollectAircraft
@@ -157,10 +157,10 @@ Public Class AircraftTests
         Assert.Equal(29, Common.nHighestACRefNo)
     End Sub
 
-    ' Job 35: Aircraft Editor, list side: add a title, modify an entry's number and cruise, and
+    ' Aircraft Editor, list side: add a title, modify an entry's number and cruise, and
     ' re-point the plans of the old number (SwapFPACRefNo).
     <Fact>
-    Public Sub Job35_EditorListSideAddsModifiesAndRepointsPlans()
+    Public Sub EditorListSideAddsModifiesAndRepointsPlans()
         Reset()
         LoadTestSet()
         Dim sMsg As String = ""
@@ -180,10 +180,10 @@ Public Class AircraftTests
         Assert.Equal("AC#4 already exists in the Aircraft List", sMsg)
     End Sub
 
-    ' Job 36: Aircraft Editor, file side: atc_id, cruise_speed and the FS9 model radius (4 bytes
+    ' Aircraft Editor, file side: atc_id, cruise_speed and the FS9 model radius (4 bytes
     ' at offset 28 of the .mdl named by model\Model.cfg) are written back.
     <Fact>
-    Public Sub Job36_EditorFileSideWritesCfgAndModelRadius()
+    Public Sub EditorFileSideWritesCfgAndModelRadius()
         Reset()
         Dim listCfgLines As New List(Of String)
         Dim sTitle As String = "AI A319 British Airways"
@@ -256,11 +256,11 @@ Public Class AircraftTests
         Assert.Equal("0", AircraftCfg.GetAIDataItem(listAgain, "AI B747-400 British Airways", "atc_heavy"))
     End Sub
 
-    ' Job 37: Substitute (MissingACs): the [seek] criteria of aifp.cfg list the installed
+    ' Substitute (MissingACs): the [seek] criteria of aifp.cfg list the installed
     ' candidates; choosing one replaces the missing entry's title and folder, keeps its number and
     ' cruise, and drops it from the missing list.
     <Fact>
-    Public Sub Job37_SubstituteReplacesTheMissingEntry()
+    Public Sub SubstituteReplacesTheMissingEntry()
         Reset()
         LoadTestSet()
         Assert.Equal({"AI A321 Iberia"}, Common.listMissingACs.Select(Function(m) m.Title))
@@ -282,10 +282,10 @@ Public Class AircraftTests
         Assert.Empty(Common.listMissingACs)
     End Sub
 
-    ' Job 38: Re-Number: from a start number, by title, and from a selected entry on; the plans'
+    ' Re-Number: from a start number, by title, and from a selected entry on; the plans'
     ' AC# follow.
     <Fact>
-    Public Sub Job38_RenumberRewritesAircraftAndPlanNumbers()
+    Public Sub RenumberRewritesAircraftAndPlanNumbers()
         Reset()
         LoadTestSet()
         listAC.RenumberAircraftFrom(10, 0, False)
@@ -307,9 +307,9 @@ Public Class AircraftTests
         Assert.Equal({"N371DA"}, Plans(40))
     End Sub
 
-    ' Job 39: Restore Cruise Speeds takes [reference speeds] cruise_speed of each installed title.
+    ' Restore Cruise Speeds takes [reference speeds] cruise_speed of each installed title.
     <Fact>
-    Public Sub Job39_RestoreCruiseSpeedsFromAircraftCfg()
+    Public Sub RestoreCruiseSpeedsFromAircraftCfg()
         Reset()
         Dim sMsg As String = ""
         listAC.MakeACListItem(Common.listAC_Main, 1, 300, "AI A319 British Airways", "", -1, sMsg, False, False)
@@ -320,9 +320,9 @@ Public Class AircraftTests
         Assert.Equal(FS9Aircraft("AI_B747-400"), Common.listAC_Main(1).Path.Replace("\", "/"))
     End Sub
 
-    ' Job 40: remove unused (the numbers the plans use are kept), selected and all aircraft.
+    ' Remove unused (the numbers the plans use are kept), selected and all aircraft.
     <Fact>
-    Public Sub Job40_RemoveUnusedSelectedAndAllAircraft()
+    Public Sub RemoveUnusedSelectedAndAllAircraft()
         Reset()
         LoadTestSet()
         Dim listUsed As New List(Of Integer)
@@ -352,9 +352,9 @@ Public Class AircraftTests
         Assert.Equal(1, listAC.GetNextACRefNo)
     End Sub
 
-    ' Job 41: Replace: the entry is removed and its plans use the other AC#.
+    ' Replace: the entry is removed and its plans use the other AC#.
     <Fact>
-    Public Sub Job41_ReplaceRepointsPlansToAnotherNumber()
+    Public Sub ReplaceRepointsPlansToAnotherNumber()
         Reset()
         LoadTestSet()
         listAC.DeleteACListItem_Index(Common.listAC_Main, listAC.GetACListIndex_RefNo(Common.listAC_Main, 5), True)
@@ -363,10 +363,10 @@ Public Class AircraftTests
         Assert.Equal({"G-EUPA", "G-EUPB", "D-AIPA"}, Plans(1))
     End Sub
 
-    ' Job 42: Delete (lbAC context menu): the title's [fltsim.N] section leaves its aircraft.cfg,
+    ' Delete (lbAC context menu): the title's [fltsim.N] section leaves its aircraft.cfg,
     ' the other sections stay, and the entry becomes missing.
     <Fact>
-    Public Sub Job42_DeleteRemovesTheTitlesFltsimSection()
+    Public Sub DeleteRemovesTheTitlesFltsimSection()
         Reset()
         LoadTestSet()
         Dim oAC As listAC.ACListItem = Common.listAC_Main(2)
@@ -388,9 +388,9 @@ Public Class AircraftTests
         Assert.Equal("", Common.listAC_Main(2).Path)
     End Sub
 
-    ' Job 43: Check for missing aircraft and textures.
+    ' Check for missing aircraft and textures.
     <Fact>
-    Public Sub Job43_CheckMissingFindsTitlesAndTextureFolders()
+    Public Sub CheckMissingFindsTitlesAndTextureFolders()
         Reset()
         LoadTestSet()
         Dim listTitles As New List(Of String)
@@ -400,10 +400,10 @@ Public Class AircraftTests
         Assert.Equal({"texture.DAL (AI B737-800 Delta)"}, listTextures)
     End Sub
 
-    ' Job 44 rests on this: the installed-title scan keeps every copy of a title (one per folder),
+    ' The installed-title scan keeps every copy of a title (one per folder),
     ' and lookups by title take the first.
     <Fact>
-    Public Sub Job44_DuplicateInstalledTitlesAreKeptPerFolder()
+    Public Sub DuplicateInstalledTitlesAreKeptPerFolder()
         Reset()
         Dim listAll As New List(Of ACFileItem)
         Using frm As New CollectAircraft
@@ -417,11 +417,11 @@ Public Class AircraftTests
         End Using
     End Sub
 
-    ' Job 45: the missing list carries the plans' registrations and the aifp.cfg [Repaints] data
+    ' The missing list carries the plans' registrations and the aifp.cfg [Repaints] data
     ' (title in archive|archive|fltsim file|source|URL); a new zip in the Repaints folder makes the
     ' archive available.
     <Fact>
-    Public Sub Job45_MissingListReadsRepaintsSectionAndArchives()
+    Public Sub MissingListReadsRepaintsSectionAndArchives()
         Reset()
         LoadTestSet()
         Dim ma As MissingAC = Common.listMissingACs.Single
@@ -442,9 +442,9 @@ Public Class AircraftTests
         Assert.False(Common.listMissingACs.Single.RepaintAvailable)
     End Sub
 
-    ' Job 46 rests on this: only http, https and ftp addresses are handed to the browser.
+    ' Only http, https and ftp addresses are handed to the browser.
     <Fact>
-    Public Sub Job46_DownloadAcceptsOnlyWebAddresses()
+    Public Sub DownloadAcceptsOnlyWebAddresses()
         Dim bWeb = Function(s As String) CBool(Invoke(Nothing, GetType(MissingACs), "IsWebUrl", s))
         Assert.True(bWeb("http://repaints.example/Iberia_A321.zip"))
         Assert.True(bWeb(" https://repaints.example/a.zip "))
@@ -454,10 +454,10 @@ Public Class AircraftTests
         Assert.False(bWeb(""))
     End Sub
 
-    ' Job 47: a repaint archive in the Repaints folder is unpacked and staged as
+    ' A repaint archive in the Repaints folder is unpacked and staged as
     ' Repaints\<title>\[fltsim.x].txt plus its texture folder.
     <Fact>
-    Public Sub Job47_ArchiveIsStagedUnderTheAircraftTitle()
+    Public Sub ArchiveIsStagedUnderTheAircraftTitle()
         Reset()
         LoadTestSet()
         ' Assign stores the archive's full path, here a rooted path outside the Repaints folder.
@@ -479,11 +479,11 @@ Public Class AircraftTests
         Assert.False(Directory.Exists(Path.Combine(sSims, "Iberia_A321_Unzip")))
     End Sub
 
-    ' Job 48: Install: the staged repaint goes into the aircraft whose .air file and model folder
+    ' Install: the staged repaint goes into the aircraft whose .air file and model folder
     ' it names, as the next [fltsim.N] with the package's [main] airline data and its own
     ' texture folder; the entry gets that folder and the staged copy is removed.
     <Fact>
-    Public Sub Job48_InstallAddsNextFltsimSectionAndTexture()
+    Public Sub InstallAddsNextFltsimSectionAndTexture()
         Reset()
         LoadTestSet()
         MakeRepaintZip(Path.Combine(Common.sFolder_Repaints, "Iberia_A321.zip"))
@@ -507,10 +507,10 @@ Public Class AircraftTests
         Assert.False(Directory.Exists(Path.Combine(Common.sFolder_Repaints, "AI A321 Iberia")))
     End Sub
 
-    ' Job 50: Add Single Livery: the plans with the registration get a new entry made from the
+    ' Add Single Livery: the plans with the registration get a new entry made from the
     ' chosen aircraft, its title suffixed with the registration when the repaint is not installed.
     <Fact>
-    Public Sub Job50_SingleLiveryAddsEntryAndRepointsItsPlans()
+    Public Sub SingleLiveryAddsEntryAndRepointsItsPlans()
         Reset()
         LoadTestSet()
         Dim listTitles As New List(Of String)
@@ -548,11 +548,11 @@ Public Class AircraftTests
         Assert.Equal({"AI A319 British Airways-G-EUPA", "AI A321 Iberia-EC-JDR"}, Common.listAC_Main.Skip(6).Select(Function(a) a.Title))
     End Sub
 
-    ' Job 51: Add Special Liveries: both [SpecialLivery.N] records are listed; installing one makes
+    ' Add Special Liveries: both [SpecialLivery.N] records are listed; installing one makes
     ' Texture.<Livery_Name> and the next [Fltsim.N] in the base aircraft's aircraft.cfg, a new
     ' entry with the base aircraft's cruise, and re-points the plans with its registration.
     <Fact>
-    Public Sub Job51_SpecialLiveryWritesFltsimTextureAndEntry()
+    Public Sub SpecialLiveryWritesFltsimTextureAndEntry()
         Reset()
         LoadTestSet()
         Dim sTexture As String = Path.Combine(sSims, "Star Alliance textures")

@@ -101,7 +101,7 @@ Friend Class UiDriver
 End Class
 
 ''' <summary>
-''' Jobs 52-56 (airport tree, Airport Editor edit/add, temporary airports, TTools bulk update,
+''' The airport tools (tree, Airport Editor edit/add, temporary airports, TTools bulk update,
 ''' collecting airports from the stand-in scenery, UTC offsets) and the rules they rest on: position
 ''' formats, great-circle distance, ICAO/IATA lookups. Each test starts from the shipped
 ''' AirportList.dat, ICAO-IATA.dat and Timezone.dat, and puts them back.
@@ -148,7 +148,7 @@ Public Class AirportTests
     End Function
 
     ''' <summary>
-    ''' Job 52: Main's "Get Airport Information" (listAP.OpenGetAirportInfo) opens the tree at the
+    ''' Main's "Get Airport Information" (listAP.OpenGetAirportInfo) opens the tree at the
     ''' airport's city; choosing the airport opens it in the Airport Editor.
     ''' </summary>
     <Fact>
@@ -180,7 +180,7 @@ Public Class AirportTests
     End Sub
 
     ''' <summary>
-    ''' Job 53: in the Airport Editor an opened airport is edited and a new one added; "Save to
+    ''' In the Airport Editor an opened airport is edited and a new one added; "Save to
     ''' AirportList.dat" writes AirportList.dat, AirportList-Updates.dat and ICAO-IATA.dat, and the
     ''' lists the tree and lookups read are rebuilt on closing.
     ''' </summary>
@@ -228,7 +228,7 @@ Public Class AirportTests
     End Sub
 
     ''' <summary>
-    ''' Job 54: FP Editor's "Confirm Temporary Airports" opens the editor on the airports kept in
+    ''' FP Editor's "Confirm Temporary Airports" opens the editor on the airports kept in
     ''' Airport_Temp.dat (not in AirportList.dat); the shown data come from that file, and once
     ''' confirmed the airport leaves it.
     ''' </summary>
@@ -288,7 +288,7 @@ Public Class AirportTests
     End Sub
 
     ''' <summary>
-    ''' Job 54: "Bulk Update" from a TTools airport file (ICAO,lat,lon,feet) with "Update Existing"
+    ''' "Bulk Update" from a TTools airport file (ICAO,lat,lon,feet) with "Update Existing"
     ''' and "All": new airports are added; a listed one takes the file's position and elevation and
     ''' keeps its names and IATA code.
     ''' </summary>
@@ -337,7 +337,7 @@ Public Class AirportTests
     End Sub
 
     ''' <summary>
-    ''' Job 55: "Find/Collect Airports" without the provided base data scans the stand-ins' stock
+    ''' "Find/Collect Airports" without the provided base data scans the stand-ins' stock
     ''' airport files (FS9 AP*.bgl in region folders, FSX APX*.bgl in numbered folders) and saves
     ''' the merged list as AirportList.dat, with FS9/FSX flags and IATA codes.
     ''' </summary>
@@ -377,7 +377,7 @@ Public Class AirportTests
     End Sub
 
     ''' <summary>
-    ''' Job 56: "Change Local Time Offset" for an airport's city is applied and saved to
+    ''' "Change Local Time Offset" for an airport's city is applied and saved to
     ''' Timezone.dat, and the local times shown for that airport move.
     ''' </summary>
     <Fact>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 18-31: the FP Editor (open, close and reopen; a plan built leg by leg; text edit; find and
+''' The FP Editor (open, close and reopen; a plan built leg by leg; text edit; find and
 ''' replace) and the flight-plan list tools of its and the Main Panel's Flight Plans menu (validate,
 ''' convert for FSX, subset, arrivals/departures timetable, per-plan timetable, ETA/ETD adjustment,
 ''' summer time, day encoding, activity levels), on tests/Data/editor (4 plans, 10 legs):
@@ -132,7 +132,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 18: Open builds the editor from the loaded lists and the settings Main read (IATA,
+    ''' Open builds the editor from the loaded lists and the settings Main read (IATA,
     ''' summer time, time zone from Timezones.txt), loads the plan asked for, attaches the context
     ''' menus; closing asks about unsaved changes, and a later Open makes a new editor.
     ''' </summary>
@@ -193,7 +193,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 19: "Start New FP", aircraft, level, 24hr, IFR, two legs typed and saved with "Save Edits"
+    ''' "Start New FP", aircraft, level, 24hr, IFR, two legs typed and saved with "Save Edits"
     ''' and "Add Leg", then "Add FP To List": the plan is added and validates; ETAs are worked out from
     ''' the A320's 447 kts (EGLL-EDDF 353 nm, 1:17).
     ''' </summary>
@@ -279,7 +279,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 19, leaving a plan with edits: asked to save them ("Yes"), the saved legs and the leg still
+    ''' Leaving a plan with edits: asked to save them ("Yes"), the saved legs and the leg still
     ''' in the edit boxes go into the plan in the list.
     ''' </summary>
     <Fact>
@@ -308,7 +308,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 19, deleting a leg: a consolidated Leg List row stands for the leg on each of its days,
+    ''' Deleting a leg: a consolidated Leg List row stands for the leg on each of its days,
     ''' and Delete removes it from every one of them.
     ''' </summary>
     <Fact>
@@ -330,7 +330,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 20: "Selected FP to Text Editor" and "Replace" put the edited plan in place of plan 4,
+    ''' "Selected FP to Text Editor" and "Replace" put the edited plan in place of plan 4,
     ''' typed on one line or several; a plan with a warning is stored only when the user says to save
     ''' anyway.
     ''' </summary>
@@ -381,7 +381,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 21: Find/Replace "Altitude = 330" by 310 in the selected plans changes every matching leg
+    ''' Find/Replace "Altitude = 330" by 310 in the selected plans changes every matching leg
     ''' and only those; "All" selects the plans that match; a replacement that fails is not stored.
     ''' </summary>
     <Fact>
@@ -425,7 +425,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 22: the editor's "Validate" reports the plan whose departure comes before the previous
+    ''' The editor's "Validate" reports the plan whose departure comes before the previous
     ''' arrival, by its number in the list; a clean list validates without error.
     ''' </summary>
     <Fact>
@@ -444,7 +444,7 @@ Public Class FPEditorTests
         CloseEditor()
     End Sub
 
-    ''' <summary>Job 23: "Convert Airports for FSX" replaces the FS9 airport ORBS by its FSX code ORBI, once.</summary>
+    ''' <summary>"Convert Airports for FSX" replaces the FS9 airport ORBS by its FSX code ORBI, once.</summary>
     <Fact>
     Public Sub ConvertForFSXReplacesRenamedAirport()
         Start()
@@ -460,7 +460,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 24: Subset on aircraft, inclusive, AC#1 only: the other plans go, and with "delete unused"
+    ''' Subset on aircraft, inclusive, AC#1 only: the other plans go, and with "delete unused"
     ''' the A320 and the airports no plan uses go too.
     ''' </summary>
     <Fact>
@@ -489,7 +489,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 25: the editor's "Time Table" lists each leg arriving at and departing from the chosen
+    ''' The editor's "Time Table" lists each leg arriving at and departing from the chosen
     ''' airport, with its flight number and registration; the dump layout pads the airport name with
     ''' tabs (three at most). A day button filters the lists by day.
     ''' </summary>
@@ -543,7 +543,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 26: the Flight Plan List's context menu "Timetable" shows the selected plan airport by
+    ''' The Flight Plan List's context menu "Timetable" shows the selected plan airport by
     ''' airport: arrival (from the previous leg), departure, flight number, altitude.
     ''' </summary>
     <Fact>
@@ -568,7 +568,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 27: ETAs of the selected plans are set to departure + flying time at the aircraft's cruise
+    ''' ETAs of the selected plans are set to departure + flying time at the aircraft's cruise
     ''' speed (A320 447 kts: EDDF-EGLL 1:17); other plans keep theirs.
     ''' </summary>
     <Fact>
@@ -592,7 +592,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 28: a departure closer than the ETD preset (20 min) to the previous arrival is moved to
+    ''' A departure closer than the ETD preset (20 min) to the previous arrival is moved to
     ''' arrival + 20, and its ETA follows the leg's own flying time (EGLL-EDDF 1:17); a plan that cannot
     ''' fit is reported.
     ''' </summary>
@@ -614,10 +614,10 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 29: "Advance to Summer Time" keeps local times, so UTC times move back by the difference
+    ''' "Advance to Summer Time" keeps local times, so UTC times move back by the difference
     ''' of each airport's offsets (London, New York: 60 min; Baghdad none); "Retard" moves them forward
-    ''' again; an airport without offsets moves by the 60 min given. Jobs 27-31 leave the list changed
-    ''' (unsaved).
+    ''' again; an airport without offsets moves by the 60 min given. The ETA, ETD, time and day
+    ''' adjustments leave the list changed (unsaved).
     ''' </summary>
     <Fact>
     Public Sub SummerTimeShiftFollowsEachAirportsOffsets()
@@ -644,7 +644,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 30: "Adjust Day-Encoding" shifts the days of weekly plans by the number entered (-1: FS9 to
+    ''' "Adjust Day-Encoding" shifts the days of weekly plans by the number entered (-1: FS9 to
     ''' FSX numbering), wrapping Sunday to Saturday; daily plans are not touched.
     ''' </summary>
     <Fact>
@@ -662,7 +662,7 @@ Public Class FPEditorTests
     End Sub
 
     ''' <summary>
-    ''' Job 31: activity levels. Proportional: plans flying more legs a week get the low end of the
+    ''' Activity levels. Proportional: plans flying more legs a week get the low end of the
     ''' range (the three daily plans 1%, the weekly plan 100%); uniform: every plan the "All traffic"
     ''' level. Both mark the list changed.
     ''' </summary>

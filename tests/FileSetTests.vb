@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 4-8: open a flight-plan set (.txt, .zip, .bgl), reload, merge, save, delete/new and compile,
+''' Open a flight-plan set (.txt, .zip, .bgl), reload, merge, save, delete/new and compile,
 ''' through File_Handling, Compiler and CompileDialog as the menus and buttons call them, on the
 ''' TTools-style sets of tests/Data/fileset (Test: 5 plans, 14 legs, 4 aircraft, 8 airports;
 ''' Merge: 2 plans written with FSX day numbers).

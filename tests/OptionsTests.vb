@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 57-61: display, time-basis and program options saved to AIFP.ini by Main_Panel.SaveIniFile
+''' Display, time-basis and program options saved to AIFP.ini by Main_Panel.SaveIniFile
 ''' and read back by Main_Panel_Load at the next start; the update check (CheckForUpdate) against a
 ''' server started here on 127.0.0.1 over stubs/update-server; the About box; printing a report.
 ''' </summary>
@@ -48,7 +48,7 @@ Public Class OptionsTests
     End Sub
 
     ''' <summary>
-    ''' Jobs 57 and 58: the options in AIFP.ini are read at start into the flags, menu ticks and
+    ''' The options in AIFP.ini are read at start into the flags, menu ticks and
     ''' boxes; changed from the Options menu ("Make Backup Files", "Check for Updates At Startup")
     ''' they are written back by SaveIniFile and read again at the next start.
     ''' </summary>
@@ -116,7 +116,7 @@ Public Class OptionsTests
     End Sub
 
     ''' <summary>
-    ''' Job 59: Help / Check for Update asks the server of "Update Server" for Update.dat, finds the
+    ''' Help / Check for Update asks the server of "Update Server" for Update.dat, finds the
     ''' newer version, downloads its zip into the program folder and checks that it is a zip.
     ''' </summary>
     <Fact>
@@ -158,7 +158,7 @@ Public Class OptionsTests
         End Try
     End Sub
 
-    ''' <summary>Job 59: with no server at the address, the check says it cannot connect.</summary>
+    ''' <summary>With no server at the address, the check says it cannot connect.</summary>
     <Fact>
     Public Sub UpdateCheckWithNoServerSaysItCannotConnect()
         TestHome.Prepare()
@@ -177,7 +177,7 @@ Public Class OptionsTests
         End Try
     End Sub
 
-    ''' <summary>Job 60: Help / About shows the program's name and version.</summary>
+    ''' <summary>Help / About shows the program's name and version.</summary>
     <Fact>
     Public Sub AboutBoxShowsNameAndVersion()
         Dim sText As String = ""
@@ -218,7 +218,7 @@ Public Class OptionsTests
     End Class
 
     ''' <summary>
-    ''' Job 61: a report of more than five lines opens in the Report window; its Print prints the
+    ''' A report of more than five lines opens in the Report window; its Print prints the
     ''' title and lines on as many pages as they need. The page size comes from the default printer,
     ''' so a printer must be installed (see README, Printer).
     ''' </summary>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 1, 3, 9, 43 and 44 on the simulator stand-ins of stubs/: the installs found at start, the
+''' The simulator stand-ins of stubs/: the installs found at start, the
 ''' target simulator chosen (aircraft list resolved against it), the scenery library entry, and the
 ''' missing-texture and duplicate-title checks. The aircraft list is tests/Data/sim/Aircraft_Sim.txt:
 ''' AC#1-4 are installed in both stand-ins, AC#5 only in FSX, AC#6 in neither.
@@ -69,7 +69,7 @@ Public Class SimulatorTests
         Return listText
     End Function
 
-    ''' <summary>Job 1 (and the stored-folder shortcut of Main_Panel_Load).</summary>
+    ''' <summary>The installs found at start (and the stored-folder shortcut of Main_Panel_Load).</summary>
     <Fact>
     Public Sub StartFindsInstallsFromStoredFoldersOrRegistry()
         TestHome.Prepare()
@@ -108,7 +108,7 @@ Public Class SimulatorTests
         End Try
     End Sub
 
-    ''' <summary>Job 3: SelectFSVersion, as the FS9/FSX buttons of Main, FP Editor and MissingACs call it.</summary>
+    ''' <summary>SelectFSVersion, as the FS9/FSX buttons of Main, FP Editor and MissingACs call it.</summary>
     <Fact>
     Public Sub ChoosingTheTargetResolvesTheAircraftList()
         TestHome.Prepare()
@@ -143,7 +143,7 @@ Public Class SimulatorTests
         Assert.Equal(6, Common.listMissingACs.Count)
     End Sub
 
-    ''' <summary>Job 9: Main_Panel.SceneryLibrary, as btnSave_Click calls it after a compile.</summary>
+    ''' <summary>Main_Panel.SceneryLibrary, as btnSave_Click calls it after a compile.</summary>
     <Fact>
     Public Sub SceneryLibraryEntryIsAppendedToEachSimulatorsSceneryCfg()
         TestHome.Prepare()
@@ -188,7 +188,7 @@ Public Class SimulatorTests
         End Try
     End Sub
 
-    ''' <summary>Job 43: Common.CheckMissingACs, as Aircraft > Check for Missing Texture Folders calls it.</summary>
+    ''' <summary>Common.CheckMissingACs, as Aircraft > Check for Missing Texture Folders calls it.</summary>
     <Fact>
     Public Sub MissingTextureFoldersAreFoundForInstalledTitles()
         TestHome.Prepare()
@@ -211,7 +211,7 @@ Public Class SimulatorTests
         Assert.Equal({"texture.ACA (AI B777-200 Air Canada)"}, listTextures)
     End Sub
 
-    ''' <summary>Job 44: Common.CheckDuplicateACs, as Aircraft > Check for Duplicate Installed Aircraft calls it.</summary>
+    ''' <summary>Common.CheckDuplicateACs, as Aircraft > Check for Duplicate Installed Aircraft calls it.</summary>
     <Fact>
     Public Sub DuplicateInstalledTitlesAreReported()
         TestHome.Prepare()

@@ -1,4 +1,4 @@
-''' <summary>Job 1: the data files shipped beside the exe, read as Main_Panel_Load reads them.</summary>
+''' <summary>The data files shipped beside the exe, read as Main_Panel_Load reads them.</summary>
 Public Class StartupTests
 
     <Fact>

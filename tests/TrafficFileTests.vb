@@ -1,6 +1,6 @@
 ''' <summary>
-''' Jobs 10-17 (and the FP Editor's "Find Selected Aircraft in Traffic Files"): the traffic-file tools
-''' of TrafficFiles.DoTrafficFiles, run on traffic files the program compiles from the small sets of
+''' The traffic-file tools of TrafficFiles.DoTrafficFiles (and the FP Editor's "Find Selected
+''' Aircraft in Traffic Files"), run on traffic files the program compiles from the small sets of
 ''' tests/Data/traffic into a copy of the simulator stand-ins: A (FS9: B747 British Airways at 400 kts
 ''' against 490 in aircraft.cfg, A320 Lufthansa, B787 "Nowhere Air" not installed), B (FSX: B777
 ''' American, A320 Air France, B777 Air Canada used by no plan), C (FSX: one plan to ZZZZ, an airport
@@ -76,7 +76,7 @@ Public Class TrafficFileTests
     End Function
 
     ''' <summary>
-    ''' Job 10: "Validate Traffic Files" on the stand-in folder finds the three traffic files and names
+    ''' "Validate Traffic Files" on the stand-in folder finds the three traffic files and names
     ''' the plan of C whose destination ZZZZ has no known position; A and B pass, and no file is rewritten.
     ''' </summary>
     <Fact>
@@ -102,7 +102,7 @@ Public Class TrafficFileTests
     End Sub
 
     ''' <summary>
-    ''' Job 10 with "Eliminate unused airports and aircraft": B is recompiled in place without the B777 Air
+    ''' "Validate Traffic Files" with "Eliminate unused airports and aircraft": B is recompiled in place without the B777 Air
     ''' Canada that no plan uses, and only B is reported as having held unused items.
     ''' </summary>
     <Fact>
@@ -121,7 +121,7 @@ Public Class TrafficFileTests
         Assert.Contains(listReport, Function(s) s.EndsWith("Traffic_C.bgl"))
     End Sub
 
-    ''' <summary>Job 11: "Find FS9 Traffic Files" lists A only: the tree offers only FS9-format files.</summary>
+    ''' <summary>"Find FS9 Traffic Files" lists A only: the tree offers only FS9-format files.</summary>
     <Fact>
     Public Sub FindFS9ListsOnlyTheFS9File()
         Start(Common.FSVER_FSX)
@@ -137,7 +137,7 @@ Public Class TrafficFileTests
     End Sub
 
     ''' <summary>
-    ''' Job 12: "Convert FS9 Traffic Files to FSX" into a chosen folder writes Traffic_A_FSX.bgl in FSX
+    ''' "Convert FS9 Traffic Files to FSX" into a chosen folder writes Traffic_A_FSX.bgl in FSX
     ''' format that opens to the same plans and aircraft; the FS9 file stays.
     ''' </summary>
     <Fact>
@@ -163,7 +163,7 @@ Public Class TrafficFileTests
     End Sub
 
     ''' <summary>
-    ''' Job 13: "Restore A/C Cruise Speeds" rewrites A with the B747's aircraft.cfg cruise speed (490, compiled
+    ''' "Restore A/C Cruise Speeds" rewrites A with the B747's aircraft.cfg cruise speed (490, compiled
     ''' with 400) and reports the B787 that is not installed, whose speed stays.
     ''' </summary>
     <Fact>
@@ -182,7 +182,7 @@ Public Class TrafficFileTests
     End Sub
 
     ''' <summary>
-    ''' Job 14: "Identify Missing Aircraft" with the All FS9 pool checks the FS9 file A only and names the
+    ''' "Identify Missing Aircraft" with the All FS9 pool checks the FS9 file A only and names the
     ''' B787, the one title of A that is not installed.
     ''' </summary>
     <Fact>
@@ -199,7 +199,7 @@ Public Class TrafficFileTests
     End Sub
 
     ''' <summary>
-    ''' Job 15: "Identify Aircraft Not Used" with the All FS9 pool names the installed FS9 titles that no
+    ''' "Identify Aircraft Not Used" with the All FS9 pool names the installed FS9 titles that no
     ''' selected file (FS9 or FSX) uses.
     ''' </summary>
     <Fact>
@@ -213,7 +213,7 @@ Public Class TrafficFileTests
     End Sub
 
     ''' <summary>
-    ''' Job 16, "Check In Which Traffic Files Aircraft Used": the pool made with "Select" from the FS9
+    ''' "Check In Which Traffic Files Aircraft Used": the pool made with "Select" from the FS9
     ''' AI_A320 and AI_B747-400 folders; each file is listed with the pool titles it uses.
     ''' </summary>
     <Fact>
@@ -236,7 +236,7 @@ Public Class TrafficFileTests
     End Sub
 
     ''' <summary>
-    ''' Job 16, "Check If Aircraft Used in Traffic Files": with FSX the target, the A320 Air France picked
+    ''' "Check If Aircraft Used in Traffic Files": with FSX the target, the A320 Air France picked
     ''' from the All FSX pool is found in B only.
     ''' </summary>
     <Fact>
@@ -251,7 +251,7 @@ Public Class TrafficFileTests
     End Sub
 
     ''' <summary>
-    ''' Job 16 from the FP Editor's "Find Selected Aircraft in Traffic Files": A and C carry the A320
+    ''' From the FP Editor's "Find Selected Aircraft in Traffic Files": A and C carry the A320
     ''' Lufthansa, B does not.
     ''' </summary>
     <Fact>
@@ -266,7 +266,7 @@ Public Class TrafficFileTests
     End Sub
 
     ''' <summary>
-    ''' Job 17: "Identify Aircraft that Visit" EGLL lists each title with a leg arriving there once, over
+    ''' "Identify Aircraft that Visit" EGLL lists each title with a leg arriving there once, over
     ''' all files; the B787 (EDDF-KJFK) and B's aircraft are not listed.
     ''' </summary>
     <Fact>
