@@ -907,7 +907,7 @@ Public Class AirportEditor
         MessageBox_NonModal.MsgBox_NonModal("Updates saved to ""AirportList.dat"".", 0, 2000, False)
     End Sub
 
-    Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Form_Closing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Cancel keeps the form open. Yes saves before closing.
         If btnSave.Enabled And bFileChanged Then
             Dim n As Integer = MsgBox("Changes have not yet been saved.  Do you wish to save them?", MsgBoxStyle.YesNoCancel)

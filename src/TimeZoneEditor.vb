@@ -256,7 +256,7 @@ Public Class TimezoneEditor
         Me.Close()
     End Sub
 
-    Private Sub btnExit_Click(ByVal sender As Object, _
+    Private Sub Form_Closing(ByVal sender As Object, _
                 ByVal e As System.Windows.Forms.FormClosingEventArgs) _
                 Handles MyBase.FormClosing
 
