@@ -155,11 +155,7 @@ Module ListLG
             ElseIf leg_.DepTime <> -2500 Then
                 'DepTime is specified, and ArrTime is not
                 'Either leg_.Duration is good, or we just use leg.Duration
-                If nRepeat > 0 Then
-                    leg.ArrTime = (leg_.DepTime + leg.Duration) Mod nRepeat
-                Else
-                    leg.ArrTime = (leg_.DepTime + leg.Duration) Mod 1440
-                End If
+                leg.ArrTime = (leg_.DepTime + leg.Duration) Mod If(nRepeat > 0, nRepeat, 1440)
             End If
 
             If leg_.FN <> -1 Then

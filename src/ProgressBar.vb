@@ -55,14 +55,7 @@ Public Class ProgressBar
         nPBValue_1 = 0
         sPBInform_1 = sInform
         sPBOwner_1 = sOwner
-        If tmrPB_1 IsNot Nothing Then
-            tmrPB_1.Stop()
-            tmrPB_1.Dispose()
-        End If
-        tmrPB_1 = New Windows.Forms.Timer
-        AddHandler tmrPB_1.Tick, AddressOf CreateProgressBar_1
-        tmrPB_1.Interval = 500
-        tmrPB_1.Start()
+        Utilities.MakeTimer(tmrPB_1, 500, AddressOf CreateProgressBar_1)
 
         ' Clearing the flag here means an abort from an earlier task does not stop the new one.
         Common.bAbort = False ' set the global to notify all pgms that this variable is now in use and should be waited upon
@@ -76,14 +69,7 @@ Public Class ProgressBar
         nPBValue_2 = 0
         sPBInform_2 = sInform
         sPBOwner_2 = sOwner
-        If tmrPB_2 IsNot Nothing Then
-            tmrPB_2.Stop()
-            tmrPB_2.Dispose()
-        End If
-        tmrPB_2 = New Windows.Forms.Timer
-        AddHandler tmrPB_2.Tick, AddressOf CreateProgressBar_2
-        tmrPB_2.Interval = 500
-        tmrPB_2.Start()
+        Utilities.MakeTimer(tmrPB_2, 500, AddressOf CreateProgressBar_2)
 
         Common.bAbort = False ' set the global to notify all pgms that this variable is now in use and should be waited upon
 
@@ -96,9 +82,7 @@ Public Class ProgressBar
     ''' </summary>
     Public Shared Sub CreateProgressBar_1(ByVal sender As Object, ByVal e As System.EventArgs)
         'Used to call the progress bar at the timed interval
-        tmrPB_1.Stop()
-        tmrPB_1.Dispose()
-        tmrPB_1 = Nothing
+        Utilities.ClearTimer(tmrPB_1)
         If frmProgressBar_1 Is Nothing Then
             frmProgressBar_1 = New ProgressBar
             OpenPB(frmProgressBar_1, nPBMax_1, nPBValue_1, sPBInform_1, sPBOwner_1)
@@ -109,9 +93,7 @@ Public Class ProgressBar
 
     Public Shared Sub CreateProgressBar_2(ByVal sender As Object, ByVal e As System.EventArgs)
         'Used to call the progress bar at the timed interval
-        tmrPB_2.Stop()
-        tmrPB_2.Dispose()
-        tmrPB_2 = Nothing
+        Utilities.ClearTimer(tmrPB_2)
         If frmProgressBar_2 Is Nothing Then
             frmProgressBar_2 = New ProgressBar
             OpenPB(frmProgressBar_2, nPBMax_2, nPBValue_2, sPBInform_2, sPBOwner_2)
@@ -201,11 +183,7 @@ Public Class ProgressBar
         If frmProgressBar_1 IsNot Nothing Then
             frmProgressBar_1.Close()
         End If
-        If tmrPB_1 IsNot Nothing Then
-            tmrPB_1.Stop()
-            tmrPB_1.Dispose()
-            tmrPB_1 = Nothing
-        End If
+        Utilities.ClearTimer(tmrPB_1)
     End Sub
 
     Public Shared Sub CloseProgressBar_2()
@@ -240,11 +218,7 @@ Public Class ProgressBar
         If sender Is frmProgressBar_1 Then
             frmProgressBar_1.Dispose()
             frmProgressBar_1 = Nothing
-            If tmrPB_1 IsNot Nothing Then
-                tmrPB_1.Stop()
-                tmrPB_1.Dispose()
-                tmrPB_1 = Nothing
-            End If
+            Utilities.ClearTimer(tmrPB_1)
         Else
             frmProgressBar_2.Dispose()
             frmProgressBar_2 = Nothing
@@ -272,15 +246,11 @@ Public Class ProgressBar
         Else
             ' If we don't enter the maximum value, assume 50 and auto-increment the pb every 100 ms
             nMax = 50
-            Dim tmrLoop As New Windows.Forms.Timer
-            AddHandler tmrLoop.Tick, AddressOf pb.AutoIncrementPB
-            tmrLoop.Interval = 100
             If pb Is frmProgressBar_1 Then
-                tmrPB_1 = tmrLoop
+                Utilities.MakeTimer(tmrPB_1, 100, AddressOf pb.AutoIncrementPB)
             Else
-                tmrPB_2 = tmrLoop
+                Utilities.MakeTimer(tmrPB_2, 100, AddressOf pb.AutoIncrementPB)
             End If
-            tmrLoop.Start()
         End If
 
         ' Maximum is set before Value because Value must lie within Minimum..Maximum. A negative

@@ -45,14 +45,7 @@ Public Class Report
         End If
         ' Opening is deferred to a 10 ms tick so the form is built from the message loop after the
         ' caller returns.
-        If tmrReport IsNot Nothing Then
-            tmrReport.Stop()
-            tmrReport.Dispose()
-        End If
-        tmrReport = New Windows.Forms.Timer
-        AddHandler tmrReport.Tick, AddressOf OpenReport
-        tmrReport.Interval = 10
-        tmrReport.Start()
+        Utilities.MakeTimer(tmrReport, 10, AddressOf OpenReport)
     End Sub
 
     Private Shared Sub OpenReport(ByVal sender As Object, ByVal e As System.EventArgs)
