@@ -80,7 +80,7 @@ Module listAC
 
         Dim bFound As Boolean = False
         Dim iTmp As Integer
-        For i = listAC_Main.Count - 1 To 0 Step -1
+        For i = listAC.Count - 1 To 0 Step -1
             iTmp = listAC_RefNo.BinarySearch(listAC.Item(i).RefNo)
             'listAC_RefNo search requirements:
             ' list must be sorted by ascending Refno (no duplicate items allowed)

@@ -330,7 +330,7 @@ Public Class AircraftEditor
 	End Sub
 
 	Private Sub rbPark_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbM.CheckedChanged, rbFt.CheckedChanged
-		DisplayAircraftData()
+		DisplayParkRadius()
 	End Sub
 
 	Private Sub btnUseAC_Clicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUseAC.Click

@@ -189,8 +189,6 @@ Public Class AirportEditor
         End If
         GetFirstBulkAirport()
 
-        ' Loading a file clears bFileChanged, which disables btnSave until the next apply.
-        bFileChanged = False
         EnableControls()
     End Sub
     Private Sub GetFirstBulkAirport()
@@ -231,9 +229,11 @@ Public Class AirportEditor
         Dim bFS9 As Boolean = rbFS9.Checked
         Dim bFSX As Boolean = rbFSX.Checked
         GetFirstBulkAirport()
-        Do
+        ' No current entry (-1) is left when every entry is already in the list and not replaced.
+        Do While iIndex_listICAO >= 0
             ' An airport already in the list is only passed here when chkReplace is checked.
-            ' GetFirstBulkAirport and GetNextIndices skip the others.
+            ' GetFirstBulkAirport and GetNextIndices skip the others, and GetAirport sets -1 for
+            ' one outside bulk mode.
             Dim i As Integer = listAirport.GetAirportIndex_ICAO(listICAO(iIndex_listICAO))
             ' i = -1 if the airport is not yet in the list.
             If i = -1 Or chkReplace.Checked Then
@@ -474,6 +474,10 @@ Public Class AirportEditor
     '\\---------------------------------------------------------------------------------------------------------------\\
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNew.Click
         ClearItems()
+        ' A new entry is checked against the list on Apply and gets no IATA code of the last one.
+        bNew = True
+        tbIATA.Text = ""
+        sOldIATA = ""
         EnableControls()
         iIndex_listICAO = -1
     End Sub
@@ -899,12 +903,12 @@ Public Class AirportEditor
                 Next
             End If
             MsgBox("Updated airport list saved.")
+            bFileChanged = False
         End If
-        bFileChanged = False
     End Sub
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         SaveFile()
-        MessageBox_NonModal.MsgBox_NonModal("Updates saved to ""AirportList.dat"".", 0, 2000, False)
+        If Not bFileChanged Then MessageBox_NonModal.MsgBox_NonModal("Updates saved to ""AirportList.dat"".", 0, 2000, False)
     End Sub
 
     Private Sub Form_Closing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -913,6 +917,7 @@ Public Class AirportEditor
             Dim n As Integer = MsgBox("Changes have not yet been saved.  Do you wish to save them?", MsgBoxStyle.YesNoCancel)
             If n = MsgBoxResult.Cancel Then
                 e.Cancel = True
+                Exit Sub
             ElseIf n = MsgBoxResult.Yes Then
                 btnSave_Click(Nothing, Nothing)
             End If

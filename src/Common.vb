@@ -1170,8 +1170,8 @@ Module Common
                     ' Example: repeat 720 turns a departure of 900 into 180. A repeat of 1440
                     ' or more is left alone. A repeat of zero or less is skipped, because
                     ' Integer Mod by zero throws.
-                    leg.DepTime = leg.DepTime Mod fp.Repeat
-                    leg.ArrTime = leg.ArrTime Mod fp.Repeat
+                    If leg.DepTime <> INVALID_TIME Then leg.DepTime = leg.DepTime Mod fp.Repeat
+                    If leg.ArrTime <> INVALID_TIME Then leg.ArrTime = leg.ArrTime Mod fp.Repeat
                 End If
                 nDepTime = leg.DepTime
                 nArrTime = leg.ArrTime

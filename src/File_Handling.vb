@@ -713,6 +713,8 @@ Module File_Handling
                 ' runs on the untrimmed line.
                 If sLine.Trim <> "" AndAlso Not sLine.StartsWith(";") AndAlso Not sLine.StartsWith("//")
                     Dim sMsg As String = ""
+                    ' A new item per line, because each item is kept in the list.
+                    ac = New listAC.ACListItem
                     If Not ACListItemFromFileLine(sLine, ac, sMsg)
                         Call ReportACIssues(listReport, ac.RefNo, sMsg)
                     ElseIf ac.RefNo > nHighestACRefNo
@@ -833,7 +835,7 @@ Module File_Handling
                 ValidateFP(fp, listAC, listAP, fFSVer, iLine + 1, _
                            sMsgList, listUsedACs, listUsedAPs, True, True)
 
-                bUnsuitableAPs = Not fp.Valid
+                bUnsuitableAPs = bUnsuitableAPs Or Not fp.Valid
             End If
             ProgressBar.IncProgressBar_1(1)
             If bAbort Then Exit For
@@ -897,7 +899,7 @@ Module File_Handling
                 End If
                 If Not ap.PositionKnown Then
                     sMsgList.Add("Airport """ & sAP & """ is not in ""AirportList.dat"" and no other positional information is available.")
-                    bUnsuitableAPs = (fFSVer = 0) Or (fFSVer = 0)
+                    bUnsuitableAPs = bUnsuitableAPs Or (fFSVer = 0) Or (fFSVer = 0)
                 End If
             End If
 
@@ -1991,7 +1993,7 @@ Module File_Handling
                 Next
             Else
                 For iChangePt = i - 1 To iChangePt Step -1
-                    leg = fp.Legs.Item(iChangePt)
+                    leg = fp.Legs.Item(i - 1)
                     fp.Legs.Insert(0, leg)
                     fp.Legs.RemoveAt(i)
                 Next

@@ -341,8 +341,8 @@ Partial Class Main_Panel
                     Next
                     'Get the list of the texture folders in the archive to install
                     For Each sFile In My.Computer.FileSystem.GetDirectories(sArchive_ExtractionFolder, FileIO.SearchOption.SearchTopLevelOnly, "texture*")
-                        If sFile.Equals(listDests(0) & "\Texture", StringComparison.OrdinalIgnoreCase) Then
-                            list_AC_Models.Add("*")
+                        If sFile.Equals(sArchive_ExtractionFolder & "\Texture", StringComparison.OrdinalIgnoreCase) Then
+                            list_AC_Textures.Add("*")
                         Else
                             list_AC_Textures.Add(GetLastPathElement(sFile))
                         End If
@@ -362,19 +362,19 @@ Partial Class Main_Panel
                             listSource(i) = sFile & "[fltsim." & nNextFltSimNo.ToString & "]"
 
                             'Check if the "title" already exists
-                            If CheckInList(GetCfgItem(listSource, 1, "title"), listDest) Then
+                            If CheckInList(GetCfgItem(listSource, i, "title"), listDest) Then
                                 SaveCfgItem(listSource, i, "title", "")
                                 bArchive_HasTitle_Duplicates = True
                             End If
 
                             'See if the "model" setting for this flight sim refers to a model folder existing in the current aircraft
-                            bArchive_MissingModels = (bArchive_MissingModels Or CheckInList(GetCfgItem(listSource, i, "model"), list_AC_Models))
+                            bArchive_MissingModels = (bArchive_MissingModels Or Not CheckInList(GetCfgItem(listSource, i, "model"), list_AC_Models))
 
                             'See if the "air" setting for this flight sim refers to a .air file existing in the current aircraft
-                            bArchive_MissingAirFile = (bArchive_MissingAirFile Or CheckInList(GetCfgItem(listSource, i, "air"), list_Archive_ACFiles))
+                            bArchive_MissingAirFile = (bArchive_MissingAirFile Or Not CheckInList(GetCfgItem(listSource, i, "air"), list_Archive_ACFiles))
 
                             'See if the "texture" setting for this flight sim refers to a model folder existing in the current aircraft
-                            bArchive_MissingTextures = (bArchive_MissingTextures Or CheckInList(GetCfgItem(listSource, i, "texture"), list_AC_Textures))
+                            bArchive_MissingTextures = (bArchive_MissingTextures Or Not CheckInList(GetCfgItem(listSource, i, "texture"), list_AC_Textures))
 
                             'Increment the [fltsim.x] counters for next batch
                             nNextFltSimNo += 1

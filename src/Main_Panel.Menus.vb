@@ -431,6 +431,9 @@ Partial Friend Class Main_Panel
 
             'Must have download info loaded either from master list or individual aircraft file, and it must be selected
             If listMissingACs.Count > 0 Then
+                cmnuAC_Install.Visible = True
+                cmnuAC_Download.Visible = True
+                cmnuAC_Assign.Visible = True
                 cmnuAC_Install.Enabled = iACMissing >= 0 AndAlso listMissingACs(iACMissing).RepaintAvailable
                 cmnuAC_Download.Enabled = iACMissing >= 0 AndAlso (listMissingACs(iACMissing).URL <> "")
                 cmnuAC_Assign.Enabled = iACMissing >= 0
@@ -541,7 +544,7 @@ Partial Friend Class Main_Panel
                 If sUserInput = "" Then
                     Exit Do
                 Else
-                    iAC_RefNo_IsNew = CInt(sUserInput)
+                    iAC_RefNo_IsNew = CInt(Val(sUserInput))
                     If listAC.GetACListIndex_RefNo(listAC_Main, iAC_RefNo_IsNew) < 0 Then
                         sUserInput = "There is no AC#" & iAC_RefNo_IsNew.ToString & " in the Aircraft List.  "
                     Else

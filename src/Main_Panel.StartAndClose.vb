@@ -419,10 +419,10 @@ Installation_Checked:
         ' before IATA codes are added.
         If listAirportList.Count = 0 Then
             If listAirport.GetAirportList() Then
-                ' BinarySearch below only gives correct results while listIATA is in AsciiCompare
-                ' order; lines read from both files are appended to the same list.
+                ' BinarySearch below only gives correct results while each list is in AsciiCompare
+                ' order, as both files are.
                 If ReadTextFile_List(Application.StartupPath & "\ICAO-IATA.dat", listIATA) > 0 Then
-                    If ReadTextFile_List(Application.StartupPath & "\FS9Chg_AIFP.txt", listIATA) > 0 Then
+                    If ReadTextFile_List(Application.StartupPath & "\FS9Chg_AIFP.txt", listFAAFS9) > 0 Then
                         s = Split(listAirportList.Item(0), "|")
                         ' Eleven fields (upper bound 10) means the IATA field is already present,
                         ' so the list is not rewritten and the call counts as success.

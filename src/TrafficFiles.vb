@@ -485,11 +485,13 @@ Friend Module TrafficFiles
                             ' A file with any invalid flight plan is neither backed up nor
                             ' recompiled. Its errors only go into the report.
                             If Not bHasBadFP Then
+                                Dim sDeletePath As String = ""
                                 If bFSXConvert Then
                                     If TreeView.bChkUser3 Then
                                         ' The source file is deleted only when the user confirmed
-                                        ' deletion at the start of the run.
-                                        Utilities.DeleteFile(sPath)
+                                        ' deletion at the start of the run, and only once the
+                                        ' converted file is written.
+                                        sDeletePath = sPath
                                     End If
                                     ' Converted output is always compiled in FSX format, whatever
                                     ' the radio button says.
@@ -527,6 +529,8 @@ Friend Module TrafficFiles
                                 If (bValidate And Not TreeView.bChkUser1) _
                                 OrElse Compiler.CompileTrafficFile(sPath, FPList, APList, listAC_In, _
                                     IIf(bFSX_Format, FifthInd.FSX, FifthInd.FS9)) Then
+                                    ' A source that is also the output was overwritten instead.
+                                    If sDeletePath <> "" AndAlso Not sDeletePath.Equals(sPath, StringComparison.OrdinalIgnoreCase) Then Utilities.DeleteFile(sDeletePath)
                                     sMsg = ""
                                     If Not bRestoreCruiseSpeeds Then
                                         If bDeletedNotUsedAP Or bDeletedNotUsedFP Then

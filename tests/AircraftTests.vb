@@ -100,6 +100,13 @@ Public Class AircraftTests
         Assert.Equal(sOut, File_Handling.SaveToFile(sOut, False, Nothing, Nothing, True))
         Assert.Equal({"AC#1,400,""AI A319 British Airways""", "AC#3,490,""AI B747-400 Lufthansa""", "AC#10,453,""AI B737-800 KLM"""},
                      File.ReadAllLines(sOut))
+
+        ' A line that is no aircraft is reported and leaves the aircraft before it as it was.
+        File.WriteAllLines(Path.Combine(sDir, "Aircraft_C.txt"), {"AC#20,460,""AI A320 Lufthansa""", "AI A320 Air France"})
+        Using New UiDriver()
+            File_Handling.LoadFile(Path.Combine(sDir, "Aircraft_C.txt"), Nothing, Common.listAC_Main, Nothing)
+        End Using
+        Assert.True(Common.listAC_Main.Single(Function(ac) ac.RefNo = 20).Valid)
     End Sub
 
     ' FPE "Send Aircraft List to Text Editor" writes Work\Aircraft_TE.txt, hands it to the
@@ -239,6 +246,8 @@ Public Class AircraftTests
             CallPrivate(frm, "GetAircraftData")
             frm.cbAircraft.SelectedIndex = frm.cbAircraft.FindStringExact("AI B747-400 British Airways")
             frm.chkHeavy.Checked = False
+            ' Feet for the parking radius keep the edit.
+            frm.rbFt.Checked = True
             Press(frm.btnSaveToFile)
             AircraftCfg.GetAircraftCfgByPath(sFolder, listAgain)
             Assert.Equal("0", AircraftCfg.GetAIDataItem(listAgain, "AI B747-400 British Airways", "atc_heavy"))
@@ -361,6 +370,21 @@ Public Class AircraftTests
         ListFP.SwapFPACRefNo(Common.listFP_Main, 5, 1, False, False)
         Assert.Equal(-1, listAC.GetACListIndex_RefNo(Common.listAC_Main, 5))
         Assert.Equal({"G-EUPA", "G-EUPB", "D-AIPA"}, Plans(1))
+
+        ' Through lbAC's "Replace" and its prompt: text that is not a number is asked again.
+        Dim queueInput As New Queue(Of String)({"one", "1"})
+        Dim listSeen As New List(Of Windows.Forms.Form)
+        Using frm As New Main_Panel, ui As New UiDriver(, Sub(f)
+                                                            If listSeen.Contains(f) OrElse f.GetType IsNot GetType(Windows.Forms.Form) Then Return
+                                                            listSeen.Add(f)
+                                                            f.Controls.OfType(Of Windows.Forms.TextBox).Single.Text = queueInput.Dequeue
+                                                            f.DialogResult = Windows.Forms.DialogResult.OK
+                                                        End Sub)
+            GetType(Main_Panel).GetField("iMouseOverItem", Flags).SetValue(frm, listAC.GetACListIndex_RefNo(Common.listAC_Main, 4))
+            Invoke(frm, GetType(Main_Panel), "cmnuAC_Replace_Click", Nothing, EventArgs.Empty)
+        End Using
+        Assert.Empty(queueInput)
+        Assert.Equal({"G-EUPA", "G-EUPB", "N371DA", "D-AIPA"}, Plans(1))
     End Sub
 
     ' Delete (lbAC context menu): the title's [fltsim.N] section leaves its aircraft.cfg,
@@ -426,6 +450,17 @@ Public Class AircraftTests
         LoadTestSet()
         Dim ma As MissingAC = Common.listMissingACs.Single
         Assert.Equal({"AI A321 Iberia", "2", "1", "  (EC-JDR)"}, {ma.Title, ma.RefNo.ToString, ma.Index.ToString, ma.RegNos})
+        ' Main's aircraft menu, opened once while nothing is missing, hides Install, Download and
+        ' Assign; they show again once an aircraft is missing.
+        Using frm As New Main_Panel
+            GetType(Main_Panel).GetField("iMouseOverItem", Flags).SetValue(frm, 1)
+            Common.listMissingACs.Clear()
+            Invoke(frm, GetType(Main_Panel), "cmnuAC_Open", frm.cmnuAC, New System.ComponentModel.CancelEventArgs)
+            Assert.False(frm.cmnuAC_Assign.Available)
+            Common.listMissingACs.Add(ma)
+            Invoke(frm, GetType(Main_Panel), "cmnuAC_Open", frm.cmnuAC, New System.ComponentModel.CancelEventArgs)
+            Assert.True(frm.cmnuAC_Assign.Available And frm.cmnuAC_Assign.Enabled)
+        End Using
 
         Assert.True(Common.ScanRepaints(False))
         ma = Common.listMissingACs.Single

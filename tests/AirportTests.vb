@@ -188,13 +188,17 @@ Public Class AirportTests
     Public Sub EditedAndAddedAirportsAreSavedAndReloaded()
         Restore()
         Try
-            Using boxes As New UiDriver()
+            Using boxes As New UiDriver(Function(s) If(s.StartsWith("Changes have not"), Windows.Forms.DialogResult.Cancel, Windows.Forms.DialogResult.None))
                 AirportEditor.listICAO = New List(Of String) From {"EGLL"}
                 Using ed As New AirportEditor
                     ed.Show()
                     WaitFor(Function() ed.tbName.Text = "Heathrow", "EGLL in the editor")
+                    ' "All" on an opened airport that is in the list updates none.
+                    Press(ed.btnDoAll)
                     Enter(ed.tbName, "Heathrow Terminal")
                     Press(ed.btnApply)
+                    ' Cancel at the unsaved-changes question keeps the editor and the applied edit.
+                    ed.Close()
 
                     Press(ed.btnNew)
                     Enter(ed.tbICAO, "egss")
@@ -207,11 +211,16 @@ Public Class AirportTests
                     Enter(ed.tbLon, "E0* 14.10'")
                     Assert.Equal("51.885*", ed.tbLat.Text)
                     Enter(ed.tbElev, "106")
+                    ' A new airport may not take the ICAO of one in the list.
+                    Enter(ed.tbICAO, "egll")
+                    Press(ed.btnApply)
+                    Enter(ed.tbICAO, "egss")
                     Press(ed.btnApply)
                     Press(ed.btnSave)
                     ed.Close()
                 End Using
-                Assert.Equal({"Airport saved/updated", "Airport saved/updated", "Updated airport list saved."}, boxes.Texts)
+                Assert.Equal({"0 airport(s) updated", "Airport saved/updated", "Changes have not yet been saved.  Do you wish to save them?",
+                              """EGLL"" is already in the airport list.", "Airport saved/updated", "Updated airport list saved."}, boxes.Texts)
             End Using
 
             Dim sEGSS As String = "United Kingdom|England|London|Stansted|N51* 53.10000'|E00* 14.10000'|106.00M|*|*|EGSS|STN"
@@ -312,6 +321,8 @@ Public Class AirportTests
                     Press(ed.btnApply)
                     ed.chkReplace.Checked = True
                     Raise(ed.chkReplace, "OnMouseClick", New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 5, 5, 0))
+                    ' Reading the file again leaves the applied airport still to be saved.
+                    Assert.True(ed.btnSave.Enabled)
                     ed.rbFS9.Checked = True
                     ed.rbFSX.Checked = True
                     Press(ed.btnDoAll)

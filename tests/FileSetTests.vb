@@ -370,6 +370,22 @@ Public Class FileSetTests
         fp.Legs.RemoveAt(1)
         Assert.False(Common.ValidateFP(fp, Common.listAC_Main, Common.listAP_Main, Common.FSVER_FS9, 1, listReport, Nothing, Nothing, True, False))
         Assert.True(fp.Valid)
+        ' A missing time is reported, also in a plan repeating within the day, and stays missing.
+        fp.Repeat = 720
+        fp.Legs(0).DepTime = Common.INVALID_TIME
+        Common.bSuppressWarnings = False
+        Common.ValidateFP(fp, Common.listAC_Main, Common.listAP_Main, Common.FSVER_FS9, 1, listReport, Nothing, Nothing, True, False)
+        Common.bSuppressWarnings = True
+        Assert.Contains(listReport, Function(s) s.Contains("Departure time missing or invalid"))
+        Assert.Equal(Common.INVALID_TIME, fp.Legs(0).DepTime)
+        ' An invalid plan blocks the compile even when the plans after it are valid.
+        fp.ACRefNo = 9
+        Common.listFP_Main.Remove(fp)
+        Common.listFP_Main.Insert(0, fp)
+        Using ui As New UiDriver()
+            Assert.False(File_Handling.ValidateListsForSave(Common.listFP_Main, Common.listAC_Main, Common.listAP_Main, Nothing, Nothing, Common.FSVER_FS9))
+            Assert.Contains(ui.Texts, Function(s) s.EndsWith("that prevent them from being compiled."))
+        End Using
 
         ' Without aircraft the compiler writes nothing.
         Dim sPath As String = Path.Combine(sDir, "Traffic_None.bgl")
