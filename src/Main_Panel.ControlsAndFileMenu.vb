@@ -331,20 +331,22 @@ Partial Class Main_Panel
                     Next
                     'Get a list of the model folders in the aircraft folder
                     For Each sFile In My.Computer.FileSystem.GetDirectories(listDests(0), FileIO.SearchOption.SearchTopLevelOnly, "Model.*")
-                        ' The plain "Model" folder is stored as "*" rather than by name, to pair
-                        ' with CheckInList turning an empty value into "*".
-                        If sFile.Equals(listDests(0) & "\Model", StringComparison.OrdinalIgnoreCase) Then
+                        ' A "Model.<name>" folder is stored as <name>, the value of its model= line.
+                        ' The plain "Model" folder is stored as "*", to pair with CheckInList
+                        ' turning an empty value into "*".
+                        If GetLastPathElement(sFile).Equals("Model", StringComparison.OrdinalIgnoreCase) Then
                             list_AC_Models.Add("*")
                         Else
-                            list_AC_Models.Add(GetLastPathElement(sFile))
+                            list_AC_Models.Add(GetLastPathElement(sFile).Substring(6))
                         End If
                     Next
                     'Get the list of the texture folders in the archive to install
                     For Each sFile In My.Computer.FileSystem.GetDirectories(sArchive_ExtractionFolder, FileIO.SearchOption.SearchTopLevelOnly, "texture*")
-                        If sFile.Equals(sArchive_ExtractionFolder & "\Texture", StringComparison.OrdinalIgnoreCase) Then
+                        ' Likewise "texture.<name>" as <name> and the plain "texture" folder as "*".
+                        If GetLastPathElement(sFile).Equals("Texture", StringComparison.OrdinalIgnoreCase) Then
                             list_AC_Textures.Add("*")
                         Else
-                            list_AC_Textures.Add(GetLastPathElement(sFile))
+                            list_AC_Textures.Add(GetLastPathElement(sFile).Substring(8))
                         End If
                     Next
 
@@ -361,8 +363,8 @@ Partial Class Main_Panel
                             'Refresh the [fltsim.x] number
                             listSource(i) = sFile & "[fltsim." & nNextFltSimNo.ToString & "]"
 
-                            'Check if the "title" already exists
-                            If CheckInList(GetCfgItem(listSource, i, "title"), listDest) Then
+                            'Check if the "title" already exists in an installed aircraft
+                            If GetAircraftCfgByTitle(listACJunk, GetCfgItem(listSource, i, "title"), fTargetFSVer) <> "" Then
                                 SaveCfgItem(listSource, i, "title", "")
                                 bArchive_HasTitle_Duplicates = True
                             End If
@@ -370,8 +372,8 @@ Partial Class Main_Panel
                             'See if the "model" setting for this flight sim refers to a model folder existing in the current aircraft
                             bArchive_MissingModels = (bArchive_MissingModels Or Not CheckInList(GetCfgItem(listSource, i, "model"), list_AC_Models))
 
-                            'See if the "air" setting for this flight sim refers to a .air file existing in the current aircraft
-                            bArchive_MissingAirFile = (bArchive_MissingAirFile Or Not CheckInList(GetCfgItem(listSource, i, "air"), list_Archive_ACFiles))
+                            'See if the "sim" setting for this flight sim refers to a .air file existing in the current aircraft
+                            bArchive_MissingAirFile = (bArchive_MissingAirFile Or Not CheckInList(GetCfgItem(listSource, i, "sim") & ".air", list_Archive_ACFiles))
 
                             'See if the "texture" setting for this flight sim refers to a model folder existing in the current aircraft
                             bArchive_MissingTextures = (bArchive_MissingTextures Or Not CheckInList(GetCfgItem(listSource, i, "texture"), list_AC_Textures))

@@ -542,6 +542,55 @@ Public Class AircraftTests
         Assert.False(Directory.Exists(Path.Combine(Common.sFolder_Repaints, "AI A321 Iberia")))
     End Sub
 
+    ' Install Archive: the archive's [fltsim] blocks are renumbered into the chosen aircraft's
+    ' aircraft.cfg with its texture folders; a title already installed is cleared, and a texture
+    ' folder the archive lacks is reported, while the named .air file and model folder are found.
+    <Fact>
+    Public Sub InstallArchiveRenumbersBlocksAndReportsProblems()
+        Reset()
+        LoadTestSet()
+        Dim sZip As String = Path.Combine(Common.sFolder_Repaints, "A320_Repaints.zip")
+        Using zip As System.IO.Compression.ZipArchive = System.IO.Compression.ZipFile.Open(sZip, System.IO.Compression.ZipArchiveMode.Create)
+            Using sw As New StreamWriter(zip.CreateEntry("[fltsim.x].txt").Open)
+                For Each sBlock As String() In {({"AI A320 Iberia", "IBE"}), ({"AI A320 Lufthansa", "DLH2"}), ({"AI A320 Vueling", "VLG"})}
+                    sw.Write("[fltsim.x]" & vbCrLf & "title=" & sBlock(0) & vbCrLf & "sim=A320" & vbCrLf & "model=" & vbCrLf & "texture=" & sBlock(1) & vbCrLf & vbCrLf)
+                Next
+            End Using
+            For Each sTexture As String In {"IBE", "DLH2"}
+                Using sw As New StreamWriter(zip.CreateEntry("texture." & sTexture & "/A320_T.bmp").Open)
+                    sw.Write("texture stand-in")
+                End Using
+            Next
+        End Using
+        Dim sFolder As String = FS9Aircraft("AI_A320")
+        Using frm As New Main_Panel, ui As New UiDriver(Function(sText) Windows.Forms.DialogResult.Yes,
+                                                         Sub(f)
+                                                             If f.Text = "Select archive file" Then
+                                                                 f.Controls.OfType(Of Windows.Forms.ComboBox).First(Function(cb) cb.DropDownStyle = Windows.Forms.ComboBoxStyle.DropDown).Text = sZip
+                                                                 f.Controls.OfType(Of Windows.Forms.Button).Single(Function(b) b.Text = "Open").PerformClick()
+                                                             ElseIf TypeOf f Is TreeView Then
+                                                                 Dim tree As TreeView = CType(f, TreeView)
+                                                                 Dim tvn As Windows.Forms.TreeNode = tree.tv.Nodes.Cast(Of Windows.Forms.TreeNode).Single(Function(n) n.Text = "")
+                                                                 For Each sPart As String In sFolder.Split({"/"c}, StringSplitOptions.RemoveEmptyEntries)
+                                                                     tvn.Expand()
+                                                                     tvn = tvn.Nodes.Cast(Of Windows.Forms.TreeNode).Single(Function(n) n.Text = sPart)
+                                                                 Next
+                                                                 tvn.Checked = True
+                                                                 tree.btnGo.PerformClick()
+                                                             End If
+                                                         End Sub)
+            Invoke(frm, GetType(Main_Panel), "InstallArchive", Nothing, EventArgs.Empty)
+            Assert.Contains("One or more errors of the following types exist:   - Duplicate title (archive title cleared)" & vbCrLf & "   - Missing Texture" & vbCrLf & vbCrLf & "Save the repaint archive anyway?", ui.Texts)
+        End Using
+        Dim listLines As New List(Of String)
+        AircraftCfg.GetAircraftCfgByPath(sFolder, listLines)
+        Dim listTitles As New List(Of String)
+        AircraftCfg.GetAITitles(listLines, listTitles)
+        Assert.Equal({"AI A320 British Airways", "AI A320 Lufthansa", "AI A320 Air France", "AI A320 Iberia", "AI A320 Vueling"}, listTitles)
+        Assert.Equal("DLH2", Utilities.GetCfgItem(listLines, Utilities.FindCfgSection(listLines, 0, "[fltsim.4]"), "texture"))
+        Assert.True(File.Exists(Path.Combine(sFolder, "texture.IBE", "A320_T.bmp")))
+    End Sub
+
     ' Add Single Livery: the plans with the registration get a new entry made from the
     ' chosen aircraft, its title suffixed with the registration when the repaint is not installed.
     <Fact>
