@@ -252,7 +252,6 @@ Partial Class Main_Panel
         Dim i As Integer           'Loop counter
         Dim sFile As String
         Dim listSource As New List(Of String)
-        Dim listDest As New List(Of String)
         Dim listDests As New List(Of String)
         Dim sArchivePath As String
         Dim nRepaintFile As Integer   'Result of extracting the archive
@@ -321,9 +320,6 @@ Partial Class Main_Panel
                             listSource.RemoveAt(lCrtIndex)
                         End If
                     Next
-
-                    'Get a list of the aircraft folders
-                    GetAllAircraftFolders(listDest, True, True, fTargetFSVer)
 
                     'Get a list of the .air files in the aircraft folder
                     For Each sFile In My.Computer.FileSystem.GetFiles(listDests(0), FileIO.SearchOption.SearchTopLevelOnly, "*.air")
