@@ -569,14 +569,8 @@ Public Class AircraftTests
                                                                  f.Controls.OfType(Of Windows.Forms.ComboBox).First(Function(cb) cb.DropDownStyle = Windows.Forms.ComboBoxStyle.DropDown).Text = sZip
                                                                  f.Controls.OfType(Of Windows.Forms.Button).Single(Function(b) b.Text = "Open").PerformClick()
                                                              ElseIf TypeOf f Is TreeView Then
-                                                                 Dim tree As TreeView = CType(f, TreeView)
-                                                                 Dim tvn As Windows.Forms.TreeNode = tree.tv.Nodes.Cast(Of Windows.Forms.TreeNode).Single(Function(n) n.Text = "")
-                                                                 For Each sPart As String In sFolder.Split({"/"c}, StringSplitOptions.RemoveEmptyEntries)
-                                                                     tvn.Expand()
-                                                                     tvn = tvn.Nodes.Cast(Of Windows.Forms.TreeNode).Single(Function(n) n.Text = sPart)
-                                                                 Next
-                                                                 tvn.Checked = True
-                                                                 tree.btnGo.PerformClick()
+                                                                 CheckFolder(CType(f, TreeView), sFolder)
+                                                                 CType(f, TreeView).btnGo.PerformClick()
                                                              End If
                                                          End Sub)
             Invoke(frm, GetType(Main_Panel), "InstallArchive", Nothing, EventArgs.Empty)

@@ -37,6 +37,17 @@ Friend Module UiSteps
         Return CStr(frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm))
     End Function
 
+    ''' <summary>Ticks a folder in a folder tree, opened from the root drive ("/" under Mono shows as the node "") down the folder's path.</summary>
+    Friend Sub CheckFolder(ByVal tree As TreeView, ByVal sFolder As String)
+        Dim tvn As Windows.Forms.TreeNode = tree.tv.Nodes.Cast(Of Windows.Forms.TreeNode).Single(Function(n) n.Text = "")
+        For Each sPart As String In sFolder.Split({"/"c, "\"c}, StringSplitOptions.RemoveEmptyEntries)
+            tvn.Expand()
+            Windows.Forms.Application.DoEvents()
+            tvn = tvn.Nodes.Cast(Of Windows.Forms.TreeNode).Single(Function(n) n.Text = sPart)
+        Next
+        tvn.Checked = True
+    End Sub
+
     ''' <summary>Calls a private member of a form (the code below a file dialog).</summary>
     Friend Function CallPrivate(ByVal o As Object, ByVal sName As String, ParamArray args() As Object) As Object
         Return o.GetType.GetMethod(sName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(o, args)

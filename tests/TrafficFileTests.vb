@@ -416,14 +416,7 @@ Public Class TrafficFileTests
             End If
             If Check1 Then tree.chkUser1.Checked = True
             For Each sFolder As String In listPick
-                ' From the root drive ("/" under Mono shows as the node "") down the folder's path.
-                Dim tvn As Windows.Forms.TreeNode = tree.tv.Nodes.Cast(Of Windows.Forms.TreeNode).Single(Function(n) n.Text = "")
-                For Each sPart As String In sFolder.Split({"/"c, "\"c}, StringSplitOptions.RemoveEmptyEntries)
-                    tvn.Expand()
-                    Windows.Forms.Application.DoEvents()
-                    tvn = tvn.Nodes.Cast(Of Windows.Forms.TreeNode).Single(Function(n) n.Text = sPart)
-                Next
-                tvn.Checked = True
+                CheckFolder(tree, sFolder)
             Next
             If listPick.Length > 0 Then tree.btnGo.PerformClick() Else tree.Close()
         End Sub
