@@ -515,10 +515,11 @@ Public Class AirportEditor
             nLon = ValidateDDMMmmPos(aplist(5), False)
             Dim sELev As String = aplist(6).Replace(",", ".")
 
-            ' Every character except the last must be a digit or a point. After a full For loop, i
-            ' equals Length - 1, so the checks below look at the last character.
+            ' Every character except the last must be a digit or a point, or a leading minus sign for
+            ' an airport below sea level. After a full For loop, i equals Length - 1, so the checks
+            ' below look at the last character.
             For i = 0 To sELev.Length - 2
-                bError = "0123456789.,".IndexOf(sELev.Chars(i)) = -1
+                bError = "0123456789.,".IndexOf(sELev.Chars(i)) = -1 AndAlso Not (i = 0 AndAlso sELev.Chars(i) = "-")
                 If bError Then Exit For
             Next
             If Not bError Then

@@ -228,6 +228,10 @@ Public Class AirportTests
                     Enter(ed.tbICAO, "egss")
                     Press(ed.btnApply)
                     Press(ed.btnSave)
+                    ' An airport below sea level opens with its elevation.
+                    Enter(ed.tbICAO, "eham")
+                    Press(ed.btnOpen_ICAO)
+                    Assert.Equal("-3.00", ed.tbElev.Text)
                     ed.Close()
                 End Using
                 Assert.Equal({"0 airport(s) updated", "Airport saved/updated", "Changes have not yet been saved.  Do you wish to save them?",
