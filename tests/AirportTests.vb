@@ -84,13 +84,16 @@ Friend Class UiDriver
     End Sub
 
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
-        For Each frm As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList
+        Dim listForms As List(Of Windows.Forms.Form) = Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList
+        ' While a box is open its form waits for it, as for a user; the step runs once it is answered.
+        Dim bBoxOpen As Boolean = listForms.Any(Function(f) f.GetType.Name = "MessageBoxForm")
+        For Each frm As Windows.Forms.Form In listForms
             If frm.GetType.Name = "MessageBoxForm" Then
                 Dim sText As String = BoxText(frm)
                 Texts.Add(sText)
                 Dim result As Windows.Forms.DialogResult = If(fAnswer Is Nothing, Windows.Forms.DialogResult.None, fAnswer(sText))
                 If result = Windows.Forms.DialogResult.None Then frm.Close() Else frm.DialogResult = result
-            ElseIf fStep IsNot Nothing AndAlso Not bInStep AndAlso exStep Is Nothing Then
+            ElseIf fStep IsNot Nothing AndAlso Not bInStep AndAlso Not bBoxOpen AndAlso exStep Is Nothing Then
                 bInStep = True
                 Try
                     fStep(frm)
